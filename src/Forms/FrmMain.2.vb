@@ -13,7 +13,7 @@ Namespace Forms
 Partial Public Class FrmMain
     Inherits Form
 
-    Private Sub OptionsToolStripMenuItem_Click(sender As System.Object, e As System.EventArgs)
+    Private Sub OptionsToolStripMenuItem_Click(sender As System.Object, e As System.EventArgs) Handles OptionsToolStripMenuItem.Click
         Dim res As MsgBoxResult = FrmGeneralSettings.ShowDialog(Globals.RegistryManager.GeneralOptions)
 
         If res <> MsgBoxResult.Ok Then
@@ -57,7 +57,7 @@ Partial Public Class FrmMain
         ButtonGo1.Refresh()
     End Sub
 
-    Private Sub btnGo_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub btnGo_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles ButtonGo1.Click
 
         panelConnectedError.Visible = False
         WebBrowser1.Visible = True
@@ -134,7 +134,7 @@ Partial Public Class FrmMain
             Dim del As EvtetecPayment.MyDelegates = myDelegatesNew
             del.IpAddres = UtilsL.ConfigIniValue(UtilsLib.UtilsL.ConfigIniType.POSIPAddress, "")
             del.Port = RegistryManager.GeneralOptions.TCPPortNumber
-            del.stepProperty = AddressOf x
+            del.stepProperty = AddressOf StepReceived
             Classes.Globals.myDelegates = del
             Classes.Globals.steps = st
             steps.Show(Me)

@@ -269,7 +269,7 @@ Namespace Forms
 
 #Region "Controls Click Handling"
 
-        Private Sub btnSelectFileImage_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
+        Private Sub btnSelectFileImage_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnSelectFileImage.Click
 
         End Sub
 
@@ -366,7 +366,7 @@ Namespace Forms
 
         Private _mFrmXmlViewer As FrmXmlViewer = Nothing
 
-        Private Sub btnXmlViewer_Click(ByVal sender As Object, ByVal e As EventArgs)
+        Private Sub btnXmlViewer_Click(ByVal sender As Object, ByVal e As EventArgs) Handles btnXmlViewer.Click
 
             ' A closed viewer is disposed, so a new one is made whenever the old one is gone or
             ' disposed.
@@ -421,7 +421,7 @@ Namespace Forms
         End Sub
 
 
-        Private Sub btnDeleteTranFile_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
+        Private Sub btnDeleteTranFile_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnDeleteFetchedFile.Click
             ' A blank path does nothing, and a missing file returns without any message.
             If txtFetchFileFullPath.Text.Trim() = String.Empty Then
                 Return
@@ -444,7 +444,7 @@ Namespace Forms
 
 #End Region
 
-        Private Sub cboDeviceType_SelectedIndexChanged(ByVal sender As System.Object, ByVal e As System.EventArgs)
+        Private Sub cboDeviceType_SelectedIndexChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles cboDeviceType.SelectedIndexChanged
             UpdateStatusStrip()
         End Sub
 
@@ -515,7 +515,7 @@ Namespace Forms
             End If
         End Sub
 
-        Private Sub btnClearLog_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
+        Private Sub btnClearLog_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles ButtonClearLog.Click
             lstLog.Items.Clear()
             ButtonClearLog.Enabled = False
             ButtonSaveLogToFile.Enabled = False
@@ -537,7 +537,7 @@ Namespace Forms
         End Sub
 
 
-        Private Sub btnSaveMoreFieldsInRegistry_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
+        Private Sub btnSaveMoreFieldsInRegistry_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnSaveMoreFieldsInRegistry.Click
         End Sub
 
         Protected Overrides Sub Dispose(ByVal disposing As Boolean)
@@ -586,17 +586,13 @@ Namespace Forms
             Next
         End Sub
 
-        Private Sub txtAmount_Leave(ByVal sender As Object, ByVal e As EventArgs)
+        Private Sub txtAmount_Leave(ByVal sender As Object, ByVal e As EventArgs) Handles txtAmount.Leave
             If txtAmount.Text.Trim() <> String.Empty Then
                 ' A blank box leaves Amount unchanged, so clearing the field does not clear the
                 ' amount.
                 Amount = txtAmount.Text
             End If
         End Sub
-
-#Region "Used for hiding and showing tab pages"
-        Public HiddenPages As Dictionary(Of Integer, TabPage)
-#End Region
 
     End Class
 End Namespace

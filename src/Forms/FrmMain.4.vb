@@ -40,7 +40,7 @@ Partial Public Class FrmMain
 
 #Region "Print"
 
-    Private Sub btnPrint_Click(sender As Object, e As EventArgs)
+    Private Sub btnPrint_Click(sender As Object, e As EventArgs) Handles btnPrint.Click
         Dim printer As New CPosPrinter(UtilsL.ConfigIniValue(UtilsL.ConfigIniType.Printer, ""))
 
         With printer
@@ -242,11 +242,11 @@ Partial Public Class FrmMain
 #Region "Services Manager"
 
 
-    Private Sub StartToolStripMenuItem_Click(sender As Object, e As EventArgs)
+    Private Sub StartToolStripMenuItem_Click(sender As Object, e As EventArgs) Handles StartToolStripMenuItem.Click
         MessageBox.Show((ServicesManager.StartService(RegistryManager.GeneralOptions.EvtetecPaymentServiceName)).ToString())
     End Sub
 
-    Private Sub StopToolStripMenuItem_Click(sender As Object, e As EventArgs)
+    Private Sub StopToolStripMenuItem_Click(sender As Object, e As EventArgs) Handles StopToolStripMenuItem.Click
         MessageBox.Show(ServicesManager.StopService(RegistryManager.GeneralOptions.EvtetecPaymentServiceName).ToString())
     End Sub
 
@@ -256,7 +256,7 @@ Partial Public Class FrmMain
 
 #Region "Histoty"
 
-    Private Sub LastTransactionToolStripMenuItem_Click(sender As Object, e As EventArgs)
+    Private Sub LastTransactionToolStripMenuItem_Click(sender As Object, e As EventArgs) Handles LastTransactionToolStripMenuItem.Click
         Dim lastTras As New LastTransaction(LastTransString)
         lastTras.ShowDialog()
     End Sub
@@ -310,7 +310,7 @@ Partial Public Class FrmMain
 
 #Region "build & run"
 
-    Private Sub btnBuildXmlOnly_Click(sender As Object, e As EventArgs)
+    Private Sub btnBuildXmlOnly_Click(sender As Object, e As EventArgs) Handles btnBuildXmlOnly.Click
         ' Saved before the text changes so that Finally can restore it, including after the early
         ' Return.
         Dim buttonGo1Text As String = btnBuildXmlOnly.Text
@@ -358,7 +358,7 @@ Partial Public Class FrmMain
             SetButtonGo1(True)
         End Try
     End Sub
-    Private Sub btnRunXml_Click(sender As Object, e As EventArgs)
+    Private Sub btnRunXml_Click(sender As Object, e As EventArgs) Handles ButtonRunXml.Click
         panelConnectedError.Visible = False
         WebBrowser1.Visible = True
         ' Requests of 22 characters or fewer after trimming are ignored without any message.
@@ -486,7 +486,7 @@ Partial Public Class FrmMain
     End Sub
 
 
-    Private Sub lstLog_KeyDown(sender As Object, e As KeyEventArgs)
+    Private Sub lstLog_KeyDown(sender As Object, e As KeyEventArgs) Handles lstLog.KeyDown
         If e.Control AndAlso e.KeyCode = Keys.C Then
             Dim sb As New StringBuilder()
             For Each item In lstLog.SelectedItems
@@ -501,7 +501,7 @@ Partial Public Class FrmMain
         End If
     End Sub
 
-    Private Sub cmdClearResponseXML_Click(sender As Object, e As EventArgs)
+    Private Sub cmdClearResponseXML_Click(sender As Object, e As EventArgs) Handles buttonClearResponseXml.Click
         panelConnectedError.Visible = False
         txtResponse.Text = String.Empty
     End Sub
@@ -509,7 +509,7 @@ Partial Public Class FrmMain
     ''' <summary>
     ''' Only a truly empty box is set to "0". Text made only of spaces is left as it is.
     ''' </summary>
-    Private Sub TextBoxEmptyToZero_Leave(sender As Object, e As EventArgs)
+    Private Sub TextBoxEmptyToZero_Leave(sender As Object, e As EventArgs) Handles txtStarsAmount.Leave, txtFirstPayment.Leave, txtNotFirstPayment.Leave, txtNoPayments.Leave, textBox_CashbackAmount_Surcharge.Leave
 
         Dim textBox As TextBox = DirectCast(sender, TextBox)
 

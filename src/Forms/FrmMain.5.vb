@@ -22,7 +22,7 @@ Namespace Forms
 Partial Public Class FrmMain
     Inherits Form
 
-    Private Sub cboFunctions_SelectedValueChanged(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub cboFunctions_SelectedValueChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles cboFunctions.SelectedValueChanged
         ButtonGo1.Enabled = cboFunctions.SelectedItem <> Functions.None
         CheckBoxSetPinPadConfiguration1.Checked = False
         txtXField.Text = UtilsL.ConfigIniValue(UtilsL.ConfigIniType.EvtetecPathOutput, "") & txtTermNo.Text & Now.ToString("yyMMddHHss")
@@ -113,7 +113,7 @@ Partial Public Class FrmMain
         End If
     End Sub
 
-    Private Sub chkIsSetConfiguration_CheckedChanged(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub chkIsSetConfiguration_CheckedChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles CheckBoxSetPinPadConfiguration1.CheckedChanged
         PPConfigurationPanel.Enabled = DirectCast(sender, CheckBox).Checked
         If Not PPConfigurationPanel.Enabled Then
             ' Turning the pinpad configuration panel off re-checks tran steps only if the address
@@ -130,7 +130,7 @@ Partial Public Class FrmMain
         End If
     End Sub
 
-    Private Sub SwipeListenerToolStripMenuItem_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub SwipeListenerToolStripMenuItem_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles SwipeListenerToolStripMenuItem.Click
         If String.IsNullOrEmpty(Globals.RegistryManager.GeneralOptions.IdleSwipeListener) Then
             MessageBox.Show(String.Format("Can't Start Server.{0} Pass IPAddress and Port.", vbCrLf))
             Return
@@ -153,11 +153,11 @@ Partial Public Class FrmMain
         End Try
     End Sub
 
-    Private Sub chkIdleSwipe_CheckedChanged(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub chkIdleSwipe_CheckedChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles chkIdleSwipe.CheckedChanged
         txtIdleSwipeAddress.Enabled = DirectCast(sender, CheckBox).Checked
     End Sub
 
-    Private Sub cboSubCommand_SelectedValueChanged(ByVal sender As Object, ByVal e As System.EventArgs) Handles cboSubCommand.SelectedValueChanged
+    Private Sub cboSubCommand_SelectedValueChanged(ByVal sender As Object, ByVal e As System.EventArgs) Handles cboSubCommand.SelectedValueChanged, cboSubCommand_2.SelectedValueChanged
         Dim cbo As ComboBox = DirectCast(sender, ComboBox)
         txtAddressForPing.Enabled = cbo.Text.Contains("Ping Address")
         txtAddressForPing_2.Enabled = txtAddressForPing.Enabled
@@ -165,7 +165,7 @@ Partial Public Class FrmMain
         labelAddressForPing_2.Enabled = labelAddressForPing.Enabled
     End Sub
 
-    Private Sub txtAddressForPing_KeyPress(ByVal sender As Object, ByVal e As System.Windows.Forms.KeyPressEventArgs)
+    Private Sub txtAddressForPing_KeyPress(ByVal sender As Object, ByVal e As System.Windows.Forms.KeyPressEventArgs) Handles txtAddressForPing.KeyPress, txtAddressForPing_2.KeyPress
         Dim tb As TextBox = TryCast(sender, TextBox)
         ' A dot is refused once the text already has four or more dots, since Split then returns
         ' more than four pieces.
@@ -186,7 +186,7 @@ Partial Public Class FrmMain
 
     End Sub
 
-    Private Sub chkEnableTranSteps_CheckedChanged(ByVal sender As Object, ByVal e As System.EventArgs)
+    Private Sub chkEnableTranSteps_CheckedChanged(ByVal sender As Object, ByVal e As System.EventArgs) Handles chkEnableTranSteps.CheckedChanged, chkEnableTranSteps_2.CheckedChanged
         txtTranStepsAddress.Enabled = DirectCast(sender, CheckBox).Checked
         txtTranStepsAddress_2.Enabled = DirectCast(sender, CheckBox).Checked
         ' Disabling the tran-steps boxes also clears them, so their text is lost when the box is
@@ -225,11 +225,11 @@ Partial Public Class FrmMain
         End If
     End Sub
 
-    Private Sub btnAbort_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub btnAbort_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnAbort.Click
         CheckBoxEndlessCycle.Checked = False
     End Sub
 
-    Private Sub txtSimpleAmount_TextChanged(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub txtSimpleAmount_TextChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles txtSimpleAmount.TextChanged
         ' The two amount boxes mirror each other. The inequality checks stop their TextChanged
         ' handlers from triggering each other endlessly.
         If txtAmount.Text <> txtSimpleAmount.Text Then
@@ -240,13 +240,13 @@ Partial Public Class FrmMain
         End If
     End Sub
 
-    Private Sub txtSimpleAmount_Leave(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub txtSimpleAmount_Leave(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles txtSimpleAmount.Leave
         If txtSimpleAmount.Text.Trim <> String.Empty Then
             Globals.Opener.Amount = txtSimpleAmount.Text.Trim
         End If
     End Sub
 
-    Private Sub txtAmount_TextChanged(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub txtAmount_TextChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles txtAmount.TextChanged
         If txtSimpleAmount.Text <> txtAmount.Text Then
             txtSimpleAmount.Text = txtAmount.Text
         End If
@@ -262,11 +262,11 @@ Partial Public Class FrmMain
         End If
     End Sub
 
-    Private Sub TabSimple_Click(ByVal sender As Object, ByVal e As System.EventArgs)
+    Private Sub TabSimple_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles TabSimple.Click
         lstSimpleTranType.SelectedIndex = 0
     End Sub
 
-    Private Sub txtRequestXML_TextChanged(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub txtRequestXML_TextChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles txtRequestXML.TextChanged
         If CheckBoxRequestAsciiMode.Checked Then
             CheckBoxRequestAsciiMode.Enabled = False
         End If
@@ -282,7 +282,7 @@ Partial Public Class FrmMain
         End If
     End Sub
 
-    Private Sub txtResponse_TextChanged(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub txtResponse_TextChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles txtResponse.TextChanged
         ' A response longer than two characters shows the browser view and scrolls to the end.
         If txtResponse.Text.Length > 2 Then
             WebBrowser2.Visible = True
@@ -299,11 +299,11 @@ Partial Public Class FrmMain
         txtQAResponse.Text = txtResponse.Text
     End Sub
 
-    Private Sub TabSimple_DragEnter(ByVal sender As System.Object, ByVal e As System.Windows.Forms.DragEventArgs)
+    Private Sub TabSimple_DragEnter(ByVal sender As System.Object, ByVal e As System.Windows.Forms.DragEventArgs) Handles TabSimple.DragEnter
         btnSimpleGo_Click(Nothing, Nothing)
     End Sub
 
-    Private Sub btnSimpleGo_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub btnSimpleGo_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles ButtonGo8.Click
         ' The amount must parse as a whole Integer. A value with a decimal point or one over
         ' Integer.MaxValue is refused.
         If Integer.TryParse(txtSimpleAmount.Text.Trim, _result) Then
@@ -338,7 +338,7 @@ Partial Public Class FrmMain
     ''' Builds the request XML only (IsBuildXmlOnly) through the normal execution path, then appends
     ''' it with its description as a new Test in the QA file.
     ''' </summary>
-    Private Sub btnSave_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub btnSave_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles buttonSaveRequestToTests.Click
         _functionInput.ApiFunctionCode = CType(cboFunctions.SelectedItem, Functions)
         Dim ErrorStep As Integer = CollectFunctionInput(_functionInput)
         If ErrorStep <> 0 Then
@@ -397,7 +397,7 @@ Partial Public Class FrmMain
         End If
     End Sub
 
-    Private Sub btnRunTest_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub btnRunTest_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles ButtonGo9.Click
         GoQa()
     End Sub
 
@@ -420,7 +420,7 @@ Partial Public Class FrmMain
         End If
     End Sub
 
-    Private Sub btbDelete_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub btbDelete_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btbDelete.Click
         DeleteQa()
         LoadTest()
     End Sub
@@ -439,7 +439,7 @@ Partial Public Class FrmMain
         Return 0
     End Function
 
-    Private Sub lsvTest_DoubleClick(ByVal sender As Object, ByVal e As System.EventArgs)
+    Private Sub lsvTest_DoubleClick(ByVal sender As Object, ByVal e As System.EventArgs) Handles lsvTest.DoubleClick
         GoQa()
     End Sub
 
@@ -482,7 +482,7 @@ Partial Public Class FrmMain
         ButtonGo9.Refresh()
     End Sub
 
-    Private Sub ContextMenuStrip1_ItemClicked(ByVal sender As Object, ByVal e As System.Windows.Forms.ToolStripItemClickedEventArgs)
+    Private Sub ContextMenuStrip1_ItemClicked(ByVal sender As Object, ByVal e As System.Windows.Forms.ToolStripItemClickedEventArgs) Handles ContextMenuStrip1.ItemClicked
         Dim CMenu As String
         CMenu = e.ClickedItem.ToString
         ' Menu actions are chosen by item caption, so changing a caption silently disables that

@@ -32,12 +32,12 @@ Partial Public Class FrmMain
         End If
     End Sub
 
-    Private Sub btnQaEdit_Click(sender As Object, e As EventArgs)
+    Private Sub btnQaEdit_Click(sender As Object, e As EventArgs) Handles btnQaEdit.Click
 
         RenameQa()
     End Sub
 
-    Private Sub lblErrorHandler_TextChanged(sender As Object, e As EventArgs)
+    Private Sub lblErrorHandler_TextChanged(sender As Object, e As EventArgs) Handles lblErrorHandler.TextChanged
 
         If lblErrorHandler.Text = "Pinpad returned empty response" Or lblErrorHandler.Text.Contains("10053") Then
             ' Setting the label's own text re-enters this handler once; the replacement text
@@ -49,7 +49,7 @@ Partial Public Class FrmMain
         lblQaError.Text = lblErrorHandler.Text
     End Sub
 
-    Private Sub Lsv_MouseDown(sender As Object, e As MouseEventArgs)
+    Private Sub Lsv_MouseDown(sender As Object, e As MouseEventArgs) Handles lsvTest.MouseDown
         If e.Button = MouseButtons.Right Then
 
             Dim HTI As DataGridView.HitTestInfo = lsvTest.HitTest(e.X, e.Y)
@@ -78,7 +78,7 @@ Partial Public Class FrmMain
         End If
     End Sub
 
-    Private Sub lsvTest_SelectedIndexChanged(sender As Object, e As EventArgs)
+    Private Sub lsvTest_SelectedIndexChanged(sender As Object, e As EventArgs) Handles lsvTest.SelectionChanged
         If lsvTest.SelectedRows.Count > 0 Then
             txtResponse.Text = String.Empty
             txtQAResponse.Text = String.Empty
@@ -116,7 +116,7 @@ Partial Public Class FrmMain
         ButtonEditRequest.Enabled = ButtonGo9.Enabled
     End Sub
 
-    Private Sub lsvTest_CellClick(sender As Object, e As DataGridViewCellEventArgs)
+    Private Sub lsvTest_CellClick(sender As Object, e As DataGridViewCellEventArgs) Handles lsvTest.CellClick
         lsvTest.ClearSelection()
 
         If (e.RowIndex > -1) Then
@@ -163,7 +163,7 @@ Partial Public Class FrmMain
 
     End Sub
 
-    Private Sub lsvTest_KeyDown(sender As Object, e As KeyEventArgs)
+    Private Sub lsvTest_KeyDown(sender As Object, e As KeyEventArgs) Handles lsvTest.KeyDown
 
         ' Tab on the description column reopens editing instead of moving to the next cell.
         If e.KeyCode = Keys.Tab And lsvTest.CurrentCell.ColumnIndex = 1 Then
@@ -198,7 +198,7 @@ Partial Public Class FrmMain
 
 #Region "JCodes"
 
-    Private Sub lstJCodes_SelectedIndexChanged(sender As Object, e As EventArgs)
+    Private Sub lstJCodes_SelectedIndexChanged(sender As Object, e As EventArgs) Handles lstJCodes.SelectedIndexChanged
 
         If cboFunctions.SelectedItem <> Classes.CEnums.Functions.PerformingTransaction Then
             textBoxPanCardNumber.Text = ""
@@ -227,7 +227,7 @@ Partial Public Class FrmMain
 
 #Region "Pan Entry Mode"
 
-    Private Sub cmbPanEntryMode_SelectedIndexChanged(sender As Object, e As EventArgs)
+    Private Sub cmbPanEntryMode_SelectedIndexChanged(sender As Object, e As EventArgs) Handles comboBox_PanEntryMode_EntryMode.SelectedIndexChanged
         _cmbPanEntryModeEntryModeSelectedValue = CType(comboBox_PanEntryMode_EntryMode.SelectedValue, CEnums.Enu_PanEntryMode_EntryMode)
     End Sub
 #End Region
@@ -235,7 +235,7 @@ Partial Public Class FrmMain
 #End Region
 
 #Region "Request"
-    Private Sub textBoxSaveRequestToTests_TextChanged(sender As Object, e As EventArgs)
+    Private Sub textBoxSaveRequestToTests_TextChanged(sender As Object, e As EventArgs) Handles textBoxSaveRequestToTests.TextChanged
         ' The 0 or 1 from If is converted to False or True: saving needs both a name and request
         ' XML.
         buttonSaveRequestToTests.Enabled = If((textBoxSaveRequestToTests.Text.Trim() = "" OrElse txtRequestXML.Text.Trim = ""), 0, 1)
@@ -243,7 +243,7 @@ Partial Public Class FrmMain
 
 #End Region
 
-    Private Sub ButtonSaveLogToFile_Click(sender As Object, e As EventArgs)
+    Private Sub ButtonSaveLogToFile_Click(sender As Object, e As EventArgs) Handles ButtonSaveLogToFile.Click
 
         SaveFileDialog1.Filter = "Text Files (*.txt)|*.txt"
         If SaveFileDialog1.ShowDialog = Windows.Forms.DialogResult.OK Then
@@ -259,21 +259,21 @@ Partial Public Class FrmMain
         End If
     End Sub
 
-    Private Sub lsvTest_CellValueChanged(sender As Object, e As DataGridViewCellEventArgs)
+    Private Sub lsvTest_CellValueChanged(sender As Object, e As DataGridViewCellEventArgs) Handles lsvTest.CellValueChanged
         ' Any committed change to column 1 also goes through RenameQa, in addition to the click
         ' and Enter rename paths.
         If (e.ColumnIndex = 1) Then RenameQa()
     End Sub
 
-    Private Sub ButtonEditRequest_Click(sender As Object, e As EventArgs)
+    Private Sub ButtonEditRequest_Click(sender As Object, e As EventArgs) Handles ButtonEditRequest.Click
         System.Diagnostics.Process.Start(_pathQaXml)
     End Sub
 
-    Private Sub CheckBoxRequestAsciiMode_CheckedChanged(sender As Object, e As EventArgs)
+    Private Sub CheckBoxRequestAsciiMode_CheckedChanged(sender As Object, e As EventArgs) Handles CheckBoxRequestAsciiMode.CheckedChanged
         PaneltWebBrowser1.Visible = Not CheckBoxRequestAsciiMode.Checked
     End Sub
 
-    Private Sub txtQARequest_TextChanged(sender As Object, e As EventArgs)
+    Private Sub txtQARequest_TextChanged(sender As Object, e As EventArgs) Handles txtQARequest.TextChanged
 
         If (ResponseReady()) Then
             WebBrowser3.Url = PrepareWebBrowserFile(_filenameRequestQaXml, txtQARequest.Text)
@@ -284,7 +284,7 @@ Partial Public Class FrmMain
         End If
     End Sub
 
-    Private Sub txtQAResponse_TextChanged(sender As Object, e As EventArgs)
+    Private Sub txtQAResponse_TextChanged(sender As Object, e As EventArgs) Handles txtQAResponse.TextChanged
         If (ResponseReady()) Then
             WebBrowser4.Visible = True
             WebBrowser4.Url = PrepareWebBrowserFile(_filenameResponseQaXml, txtQAResponse.Text)
@@ -294,7 +294,7 @@ Partial Public Class FrmMain
 
     End Sub
 
-    Private Sub txtSimpleRequest_TextChanged(sender As Object, e As EventArgs)
+    Private Sub txtSimpleRequest_TextChanged(sender As Object, e As EventArgs) Handles txtSimpleRequest.TextChanged
         ' A position greater than 0 is required, so the closing tag must follow some content; text
         ' that starts with it does not count.
         If txtSimpleRequest.Text.IndexOf("</Request>", StringComparison.Ordinal) > 0 Then
@@ -310,7 +310,7 @@ Partial Public Class FrmMain
         End If
     End Sub
 
-    Private Sub txtSimpleResponse_TextChanged(sender As Object, e As EventArgs)
+    Private Sub txtSimpleResponse_TextChanged(sender As Object, e As EventArgs) Handles txtSimpleResponse.TextChanged
         WebBrowser6.Visible = ResponseReady()
         If WebBrowser6.Visible Then WebBrowser6.Url = PrepareWebBrowserFile(_filenameResponseSimpleXml, txtSimpleResponse.Text)
     End Sub
@@ -320,7 +320,7 @@ Partial Public Class FrmMain
         Return txtSimpleResponse.Text.IndexOf("</EMV_Output>", StringComparison.Ordinal) > 0 Or txtSimpleResponse.Text.IndexOf("</Response>", StringComparison.Ordinal) > 0
     End Function
 
-    Private Sub txtRecordsPerReques_Leave(sender As Object, e As EventArgs)
+    Private Sub txtRecordsPerReques_Leave(sender As Object, e As EventArgs) Handles txtRecordsPerRequest.Leave
 
         Dim data As String = txtRecordsPerRequest.Text.Trim
         ' Both checks use the value read before either assignment, which keeps the count between 1
@@ -334,7 +334,7 @@ Partial Public Class FrmMain
 
     End Sub
 
-    Private Sub txtEditDigit_KeyPress(ByVal sender As Object, ByVal e As System.Windows.Forms.KeyPressEventArgs)
+    Private Sub txtEditDigit_KeyPress(ByVal sender As Object, ByVal e As System.Windows.Forms.KeyPressEventArgs) Handles txtAmount.KeyPress, txtSimpleAmount.KeyPress, txtStarsAmount.KeyPress, txtCurrentRecord.KeyPress, txtRecordsPerRequest.KeyPress, txtFileNumber.KeyPress, textBoxOrdinalRecord.KeyPress, TextBoxBlockSize.KeyPress, TextBoxMaximumLoopCounter.KeyPress
 
         'This event occur when enter characters into textBox.
         'Allowed only digit and control charater
@@ -354,7 +354,7 @@ Partial Public Class FrmMain
         End If
     End Sub
 
-    Private Sub btnClearTRANListView_Click(sender As Object, e As EventArgs)
+    Private Sub btnClearTRANListView_Click(sender As Object, e As EventArgs) Handles btnClearTRANListView.Click
 
         listBoxBase64.Items.Clear()
         DataGridView1.DataSource = Nothing
@@ -363,7 +363,7 @@ Partial Public Class FrmMain
 
     End Sub
 
-    Private Sub listBoxBase64_SelectedIndexChanged(sender As Object, e As EventArgs)
+    Private Sub listBoxBase64_SelectedIndexChanged(sender As Object, e As EventArgs) Handles listBoxBase64.SelectedIndexChanged
 
         If String.IsNullOrEmpty(listBoxBase64.Text) Then
 
@@ -421,7 +421,7 @@ Partial Public Class FrmMain
         End If
     End Sub
 
-    Private Sub DataGridView1_CellFormatting(sender As Object, e As System.Windows.Forms.DataGridViewCellFormattingEventArgs)
+    Private Sub DataGridView1_CellFormatting(sender As Object, e As System.Windows.Forms.DataGridViewCellFormattingEventArgs) Handles DataGridView1.CellFormatting
         ' Row 0 is skipped. The highlighted field numbers are the ones DataGridView1_CellEnter can
         ' interpret, so both lists must be kept in step.
         If e.RowIndex >= 1 AndAlso e.ColumnIndex = 2 Then
@@ -432,7 +432,7 @@ Partial Public Class FrmMain
         End If
     End Sub
 
-    Private Sub DataGridView1_CellEnter(sender As Object, e As DataGridViewCellEventArgs)
+    Private Sub DataGridView1_CellEnter(sender As Object, e As DataGridViewCellEventArgs) Handles DataGridView1.CellEnter
 
         If e.RowIndex > -1 Then
 
@@ -555,13 +555,13 @@ Partial Public Class FrmMain
         End Try
     End Function
 
-    Private Sub buttonCopyToClipboard_Click(sender As Object, e As EventArgs)
+    Private Sub buttonCopyToClipboard_Click(sender As Object, e As EventArgs) Handles buttonCopyToClipboard.Click
 
         If Not String.IsNullOrEmpty(_parsing) Then Clipboard.SetText(_parsing)
 
     End Sub
 
-    Private Sub CheckBoxEndlessCycle_CheckedChanged(sender As Object, e As EventArgs)
+    Private Sub CheckBoxEndlessCycle_CheckedChanged(sender As Object, e As EventArgs) Handles CheckBoxEndlessCycle.CheckedChanged
 
         TextBoxMaximumLoopCounter.Enabled = CheckBoxEndlessCycle.Checked
         ' Unchecked shows "Till"; checking it enables the box with a default of 10.
@@ -569,14 +569,14 @@ Partial Public Class FrmMain
 
     End Sub
 
-    Private Sub TextBoxMaximumLoopCounter_Enter(sender As Object, e As EventArgs)
+    Private Sub TextBoxMaximumLoopCounter_Enter(sender As Object, e As EventArgs) Handles TextBoxMaximumLoopCounter.Enter
         ' Entering the box replaces the "Till" placeholder with a number.
         If (TextBoxMaximumLoopCounter.Text = "Till") Then
             TextBoxMaximumLoopCounter.Text = "10"
         End If
     End Sub
 
-    Private Sub MyTabControl_SelectedIndexChanged(sender As Object, e As EventArgs)
+    Private Sub MyTabControl_SelectedIndexChanged(sender As Object, e As EventArgs) Handles MyTabControl.SelectedIndexChanged
         ' Direction is only assigned when it differs, so switching to the receipt tabs does not
         ' reset a box that is already right.
         If MyTabControl.SelectedIndex = 6 Then
@@ -613,11 +613,11 @@ Partial Public Class FrmMain
         End If
     End Sub
 
-    Private Sub txtFetchFileFullPath_TextChanged(sender As Object, e As EventArgs)
+    Private Sub txtFetchFileFullPath_TextChanged(sender As Object, e As EventArgs) Handles txtFetchFileFullPath.TextChanged
         btnDeleteFetchedFile.Enabled = Not txtFetchFileFullPath.Text.Trim() = ""
     End Sub
 
-    Private Sub ButtonAddTranFromClipboard_Click(sender As Object, e As EventArgs)
+    Private Sub ButtonAddTranFromClipboard_Click(sender As Object, e As EventArgs) Handles ButtonAddTranFromClipboard.Click
 
         Dim clipboardText = Clipboard.GetText
         ' Clipboard text of 16 characters or fewer is not added to the record list.
@@ -627,7 +627,7 @@ Partial Public Class FrmMain
 
     End Sub
 
-    Private Sub TextBoxBlockSize_Leave(sender As Object, e As EventArgs)
+    Private Sub TextBoxBlockSize_Leave(sender As Object, e As EventArgs) Handles TextBoxBlockSize.Leave
         ' An entry shorter than two characters is reset to 1024; larger values are capped at 7777.
         If TextBoxBlockSize.Text.Length < 2 Then
             TextBoxBlockSize.Text = "1024"
@@ -637,7 +637,7 @@ Partial Public Class FrmMain
         End If
     End Sub
 
-    Private Sub lstCreditTerms_SelectedIndexChanged(sender As Object, e As EventArgs)
+    Private Sub lstCreditTerms_SelectedIndexChanged(sender As Object, e As EventArgs) Handles lstCreditTerms.SelectedIndexChanged
 
         ' Installments apply only to credit terms after the third entry; the Tag carries the same
         ' state as "1" or empty.

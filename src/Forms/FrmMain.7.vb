@@ -47,7 +47,7 @@ Partial Public Class FrmMain
     ''' loads. Clearing the picture leaves the point total unchanged.
     ''' </summary>
     Private Sub btnClearSignatureDisplay_Click(ByVal sender As Object, _
-    ByVal e As EventArgs)
+    ByVal e As EventArgs) Handles btnClearSignatureDisplay2.Click
         If (Me.btnClearSignatureDisplay2.Enabled) Then
             Me.picSignature2.Image = Nothing
             Me.btnClearSignatureDisplay2.Enabled = False
@@ -55,13 +55,13 @@ Partial Public Class FrmMain
     End Sub
 
     Private Sub btnDisplaySignatureFile_Click(ByVal sender As Object, _
-    ByVal e As EventArgs)
+    ByVal e As EventArgs) Handles btnDisplaySignatureFile2.Click
 
         DisplaySignatureFile()
     End Sub
 
     Private Sub btnBrowseSignatureFile_Click(ByVal sender As Object, _
-    ByVal e As EventArgs)
+    ByVal e As EventArgs) Handles btnBrowseSignatureFile2.Click
 
         MyOpenFileDialog.FileName = "Signature.Sig"
         MyOpenFileDialog.InitialDirectory = UtilsLib.UtilsL.ConfigIniValue(UtilsLib.UtilsL.ConfigIniType.Flows, "")
@@ -149,7 +149,7 @@ Partial Public Class FrmMain
     ''' Leaving the function list always resets the block number to 1, whether or not the selection
     ''' changed.
     ''' </summary>
-    Private Sub cboFunctions_Leave(ByVal sender As Object, ByVal e As System.EventArgs)
+    Private Sub cboFunctions_Leave(ByVal sender As Object, ByVal e As System.EventArgs) Handles cboFunctions.Leave
         Me.TextBoxBlockNumber.Text = "1"
     End Sub
     ''' <summary>
@@ -157,7 +157,7 @@ Partial Public Class FrmMain
     ''' centres. Every other index, including 0, 2 and -1 for no selection, aligns left. Focus then
     ''' returns to that line.
     ''' </summary>
-    Private Sub ComboBoxAlign1_SelectedIndexChanged(ByVal sender As Object, ByVal e As EventArgs)
+    Private Sub ComboBoxAlign1_SelectedIndexChanged(ByVal sender As Object, ByVal e As EventArgs) Handles ComboBoxAlign1.SelectedIndexChanged, ComboBoxAlign2.SelectedIndexChanged, ComboBoxAlign3.SelectedIndexChanged, ComboBoxAlign4.SelectedIndexChanged
         Dim aControl As Global.System.Windows.Forms.ComboBox = sender
 
         Dim Tag As Int32 = CInt(aControl.Tag)
@@ -192,7 +192,7 @@ Partial Public Class FrmMain
     ''' Transaction-step controls are usable only while pin-pad configuration is set. Unchecking it
     ''' clears the enable box but keeps the must flag and the address text.
     ''' </summary>
-    Private Sub CheckBoxSetPinPadConfiguration2_CheckedChanged(ByVal sender As Object, ByVal e As EventArgs)
+    Private Sub CheckBoxSetPinPadConfiguration2_CheckedChanged(ByVal sender As Object, ByVal e As EventArgs) Handles CheckBoxSetPinPadConfiguration2.CheckedChanged
         Me.chkEnableTranSteps_2.Enabled = Me.CheckBoxSetPinPadConfiguration2.Checked
         Me.chkMustTranSteps_2.Enabled = Me.CheckBoxSetPinPadConfiguration2.Checked
         Me.txtTranStepsAddress_2.Enabled = Me.CheckBoxSetPinPadConfiguration2.Checked
@@ -206,7 +206,7 @@ Partial Public Class FrmMain
     ''' unchecked and disabled while this one is checked.
     ''' </summary>
     Private Sub CheckBoxGetPinPadConfigurationWithoutTerminalId_CheckedChanged(ByVal sender As Object, _
-ByVal e As EventArgs)
+ByVal e As EventArgs) Handles CheckBoxGetPinPadConfigurationWithoutTerminalId2.CheckedChanged
         Me.CheckBoxSetPinPadConfiguration2.Enabled = Not Me.CheckBoxGetPinPadConfigurationWithoutTerminalId2.Checked
         If Me.CheckBoxGetPinPadConfigurationWithoutTerminalId2.Checked Then
             Me.CheckBoxSetPinPadConfiguration2.Checked = False
@@ -216,13 +216,13 @@ ByVal e As EventArgs)
     ''' Same rule for the first set of controls.
     ''' </summary>
     Private Sub CheckBoxGetPinPadConfigurationWithoutTerminalId0_CheckedChanged(ByVal sender As Object, _
-ByVal e As EventArgs)
+ByVal e As EventArgs) Handles CheckBoxGetPinPadConfigurationWithoutTerminalId1.CheckedChanged
         Me.CheckBoxSetPinPadConfiguration1.Enabled = Not Me.CheckBoxGetPinPadConfigurationWithoutTerminalId1.Checked
         If Me.CheckBoxGetPinPadConfigurationWithoutTerminalId1.Checked Then
             Me.CheckBoxSetPinPadConfiguration1.Checked = False
         End If
     End Sub
-    Private Sub chkMustTranSteps_CheckedChanged(ByVal sender As Object, ByVal e As EventArgs)
+    Private Sub chkMustTranSteps_CheckedChanged(ByVal sender As Object, ByVal e As EventArgs) Handles chkMustTranSteps.CheckedChanged, chkMustTranSteps_2.CheckedChanged
     End Sub
 
 #Region "General Handlers"
@@ -236,7 +236,7 @@ ByVal e As EventArgs) Handles LabelContinueJ2.Click
         End If
     End Sub
     Private Sub Label2_Click(ByVal sender As Object, _
-    ByVal e As EventArgs)
+    ByVal e As EventArgs) Handles Label2.Click
         If (Me.cboFunctions.CanFocus) Then
             Me.cboFunctions.Focus()
         End If
@@ -246,7 +246,7 @@ ByVal e As EventArgs) Handles LabelContinueJ2.Click
     ''' then "". An empty address always unchecks transaction steps, so they cannot stay enabled
     ''' without one.
     ''' </summary>
-    Private Sub txtTranStepsAddress_Leave(ByVal sender As Object, ByVal e As EventArgs)
+    Private Sub txtTranStepsAddress_Leave(ByVal sender As Object, ByVal e As EventArgs) Handles txtTranStepsAddress.Leave
         Me.txtTranStepsAddress.Text = Me.txtTranStepsAddress.Text.Trim()
 
         If (Me.txtTranStepsAddress.Text.Length < 5) Then
@@ -264,7 +264,7 @@ ByVal e As EventArgs) Handles ButtonCardo.Click
     ''' Tooltip repeats the full path so a name wider than the box can still be read.
     ''' </summary>
     Private Sub txtSignatureFilename2_TextChanged(ByVal sender As Object, _
-    ByVal e As EventArgs)
+    ByVal e As EventArgs) Handles txtSignatureFilename2.TextChanged
 
         MyToolTip.SetToolTip(txtSignatureFilename2, txtSignatureFilename2.Text)
     End Sub

@@ -47,9 +47,6 @@ Partial Public Class FrmMain
     ' Fields
     Private Shared ReadOnly FontCourierNew As Font = New Font("Courier New", 12.0!, FontStyle.Bold, GraphicsUnit.Point, CType(0, Byte))
 
-    'local vars
-    Private Property ApiFunctions As CApiFunction
-
     Public Property XmlViewer As FrmXmlViewer
         Get
             Return _mFrmXmlViewer
@@ -101,7 +98,27 @@ Partial Public Class FrmMain
 
     Protected Overridable Property UseEvtetecPerformCommand As Boolean
 
+    Friend StatusRename As Integer
+    Private LoopCounter As Integer
+    Private _buttonGo1Left, _buttonGo1Top, _buttonGo1Height, _buttonGo1Width As Integer
+    Private _clicks As Integer
+    Private _result As Integer
+    Private _mBDuringPopulation As Boolean
+
 #End Region
+
+    ''' <summary>
+    ''' Shows the waiting message centred over the main window, or hides it.
+    ''' </summary>
+    Public Sub PublicMessageFormShow(show As Boolean)
+        If show Then
+            PublicMessageForm.StartPosition = FormStartPosition.Manual
+            PublicMessageForm.Location = New Point(Location.X + (Width - PublicMessageForm.Width) \ 2, Location.Y + (Height - PublicMessageForm.Height) \ 2)
+            PublicMessageForm.Show(Me)
+        Else
+            PublicMessageForm.Hide()
+        End If
+    End Sub
 
     Private Sub btn_MouseEnter(ByVal sender As Object, ByVal e As EventArgs) Handles ButtonCardo.MouseEnter
         ButtonMouseEnter(sender, 1)
@@ -260,7 +277,7 @@ Partial Public Class FrmMain
         End If
     End Sub
 
-    Private Sub AboutToolStripMenuItem_Click(ByVal sender As Object, ByVal e As EventArgs)
+    Private Sub AboutToolStripMenuItem_Click(ByVal sender As Object, ByVal e As EventArgs) Handles AboutToolStripMenuItem.Click
         My.Forms.FrmAboutBox.ShowDialog()
     End Sub
 
@@ -378,11 +395,11 @@ Partial Public Class FrmMain
         Return ncount
     End Function
 
-    Private Sub btnRefreshSerialPorts_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub btnRefreshSerialPorts_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnRefreshSerialPorts.Click
         PopulatePortsCombobox()
     End Sub
 
-    Private Sub ComboBoxEnableSerialPorts_SelectedIndexChanged(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub ComboBoxEnableSerialPorts_SelectedIndexChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles ComboBoxEnableSerialPorts.SelectedIndexChanged
         CboPortsSelectedIndexChanged()
     End Sub
 
@@ -399,12 +416,12 @@ Partial Public Class FrmMain
         Return 0
     End Function
 
-    Private Sub RestoreToolStripMenuItem_Click(ByVal sender As Object, ByVal e As EventArgs)
+    Private Sub RestoreToolStripMenuItem_Click(ByVal sender As Object, ByVal e As EventArgs) Handles RestoreToolStripMenuItem.Click
         NotifyIcon.Visible = False
         Me.Visible = True
     End Sub
 
-    Private Sub NotifyIcon_MouseDoubleClick(ByVal sender As Object, ByVal e As MouseEventArgs)
+    Private Sub NotifyIcon_MouseDoubleClick(ByVal sender As Object, ByVal e As MouseEventArgs) Handles NotifyIcon.MouseDoubleClick
         NotifyIcon.Visible = False
         Me.Visible = True
     End Sub
@@ -433,7 +450,7 @@ Partial Public Class FrmMain
         Return 0
     End Function
 
-    Private Sub ExitToolStripMenuItem1_Click_1(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub ExitToolStripMenuItem1_Click_1(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles ExitToolStripMenuItem1.Click
         ' Must be set before CloseEverything, because Close raises the form's closing events right
         ' away.
         FinalExit = True

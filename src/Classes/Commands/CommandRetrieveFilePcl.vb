@@ -186,7 +186,7 @@ Namespace Classes.Commands
             Return 0
         End Function
 
-        Public Function ExecuteXml(xml As String) As Integer
+        Public Function ExecuteXml(xml As String) As Integer Implements ICommand.ExecuteXml
             Dim result As String = ""
             Dim err As Integer
             'Send the XML message and Wait for reply
