@@ -218,7 +218,7 @@ Partial Public Class FrmMain
 
             File.WriteAllText(filename, xml)
 
-            Return New Uri(filename)
+            Return New Uri(Path.GetFullPath(filename))
         Catch ex As Exception
         End Try
     End Function
