@@ -2,7 +2,8 @@ Imports System.ServiceProcess
 
 Namespace Classes
     ''' <summary>
-    ''' Starts and stops a Windows service by name; a failure gives the exception's message.
+    ''' Starts and stops a Windows service by name; a failure gives the exception's message, and
+    ''' where the system has no service manager, that the service was not found.
     ''' </summary>
     Public Class ServicesManager
         Private Shared ReadOnly WaitTime As TimeSpan = TimeSpan.FromSeconds(10)
@@ -14,6 +15,8 @@ Namespace Classes
                     sc.WaitForStatus(ServiceControllerStatus.Running, WaitTime)
                 End Using
                 Return "Service " & name & " started"
+            Catch ex As NotImplementedException
+                Return NotFound(name)
             Catch ex As Exception
                 Return ex.Message
             End Try
@@ -26,9 +29,16 @@ Namespace Classes
                     sc.WaitForStatus(ServiceControllerStatus.Stopped, WaitTime)
                 End Using
                 Return "Service " & name & " stopped"
+            Catch ex As NotImplementedException
+                Return NotFound(name)
             Catch ex As Exception
                 Return ex.Message
             End Try
+        End Function
+
+        ' Mono has no service manager outside Windows, so no service of any name can be found there.
+        Private Shared Function NotFound(name As String) As String
+            Return "Service " & name & " was not found on this computer"
         End Function
     End Class
 End Namespace

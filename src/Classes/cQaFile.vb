@@ -45,8 +45,12 @@ Namespace Classes
             For Each test As XmlElement In doc.SelectNodes("/SmartRetailTesterQA/Test")
                 Dim idNode = test.SelectSingleNode("ID")
                 Dim descNode = test.SelectSingleNode("Description")
-                _grid.Rows.Add(If(idNode Is Nothing, "", idNode.InnerText.Trim()),
-                               If(descNode Is Nothing, "", descNode.InnerText))
+                ' The cells are filled before the row is added: Mono's Rows.Add(values) adds the row
+                ' (raising SelectionChanged, whose handler reads the ID) before setting them.
+                Dim row As New DataGridViewRow()
+                row.CreateCells(_grid, If(idNode Is Nothing, "", idNode.InnerText.Trim()),
+                                If(descNode Is Nothing, "", descNode.InnerText))
+                _grid.Rows.Add(row)
             Next
         End Sub
 

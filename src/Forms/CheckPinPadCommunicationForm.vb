@@ -2,7 +2,7 @@ Imports SmartRetailTester.Classes
 
 Namespace Forms
 ''' <summary>
-''' Chooses which hosts the communication test checks. OK writes the boxes back into Input.
+''' Chooses which hosts the communication test checks. Closing with OK writes the boxes back into Input.
 ''' </summary>
 Public Class CheckPinPadCommunicationForm
     Inherits System.Windows.Forms.Form
@@ -23,7 +23,8 @@ Public Class CheckPinPadCommunicationForm
         chkReportServer.Checked = input.CheckReportServer
     End Sub
 
-    Private Sub btnOK_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnOK.Click
+    Private Sub CheckPinPadCommunicationForm_FormClosing(ByVal sender As Object, ByVal e As FormClosingEventArgs) Handles Me.FormClosing
+        If DialogResult <> DialogResult.OK Then Return
         Input.CheckShva = chkShva.Checked
         Input.CheckSwitch = chkSwitch.Checked
         Input.CheckEvtetecHost = chkEvtetecHost.Checked

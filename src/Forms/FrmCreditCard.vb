@@ -6,7 +6,7 @@ Public Class FrmCreditCard
     Inherits System.Windows.Forms.Form
 
     ''' <summary>
-    ''' The Track2 typed in, set when OK is pressed; "" otherwise.
+    ''' The Track2 typed in, set when the form closes with OK; "" otherwise.
     ''' </summary>
     Public Property Track2 As String = ""
 
@@ -14,8 +14,8 @@ Public Class FrmCreditCard
         InitializeComponent()
     End Sub
 
-    Private Sub btnOK_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnOK.Click
-        Track2 = txtTrack2.Text
+    Private Sub FrmCreditCard_FormClosing(ByVal sender As Object, ByVal e As FormClosingEventArgs) Handles Me.FormClosing
+        If DialogResult = DialogResult.OK Then Track2 = txtTrack2.Text
     End Sub
 
     Private Sub InitializeComponent()

@@ -82,7 +82,7 @@ Public Class FrmGeneralSettings
         'cboInterfaceType
         '
         Me.cboInterfaceType.DropDownStyle = System.Windows.Forms.ComboBoxStyle.DropDownList
-        Me.cboInterfaceType.Items.AddRange(New Object() {"USB", "HTTP", "TCP", "WS", "SSocket"})
+        Me.cboInterfaceType.Items.AddRange(New Object() {"USB", "HTTP", "TCP", "WS", "Socket"})
         Me.cboInterfaceType.Location = New System.Drawing.Point(190, 12)
         Me.cboInterfaceType.Name = "cboInterfaceType"
         Me.cboInterfaceType.Size = New System.Drawing.Size(200, 21)

@@ -163,7 +163,7 @@ Namespace EvtetecISO
             If b.Length < 4 + bitmapLength Then Throw New FormatException("Message too short for its secondary bitmap.")
 
             Dim rows As New List(Of IsoField) From {
-                New IsoField With {.No = 0, .Name = "Message Type Indicator", .Value = mti},
+                New IsoField With {.No = 0, .Name = "MTI", .Value = mti},
                 New IsoField With {.No = 1, .Name = "Bitmap", .Value = ToHex(b, 4, bitmapLength)}
             }
             Dim pos = 4 + bitmapLength

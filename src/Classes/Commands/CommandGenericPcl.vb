@@ -70,11 +70,8 @@ Namespace Classes.Commands
             _input.TermNo = _pFunctionInput.TermNo
             _input.SubCommand = _pFunctionInput.SubCommand
 
-            ' With =, an empty string equals Nothing in VB. An empty PingAddress therefore also
-            ' leaves Address as it was on the previous run.
-            If Not _pFunctionInput.PingAddress = Nothing Then
-                _input.Address = _pFunctionInput.PingAddress
-            End If
+            ' The address goes only with Ping Address; any other subcommand sends none.
+            _input.Address = If(_pFunctionInput.SubCommand = CEnums.SubCommand.PingAddress, _pFunctionInput.PingAddress, "")
 
             Globals.Opener.ClearOutputFields()
             ' The request is logged and shown before the build-only check, so build-only mode
