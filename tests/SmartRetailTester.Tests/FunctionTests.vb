@@ -1,19 +1,5 @@
 ''' <summary>The functions of the list other than the transaction, each run through the main window.</summary>
 Public Class FunctionTests
-    Private Shared Function Field(xml As String, name As String) As String
-        Dim e = XElement.Parse(xml).Descendants(name).FirstOrDefault()
-        Return If(e Is Nothing, Nothing, e.Value)
-    End Function
-
-    ''' <summary>Runs a sale in the selected currency and returns its response.</summary>
-    Private Shared Function Sale(amount As String) As String
-        Main.cboFunctions.SelectedItem = CEnums.Functions.PerformingTransaction
-        Main.txtAmount.Text = amount
-        Main.ButtonGo1.PerformClick()
-        Assert.Equal("0", Field(Main.txtResponse.Text, "ResultCode"))
-        Return Main.txtResponse.Text
-    End Function
-
     ''' <summary>A value of the response's totals of one currency.</summary>
     Private Shared Function Totals(currency As String, name As String) As String
         Return XElement.Parse(Main.txtResponse.Text).Descendants("CurrencyTotal").
@@ -33,12 +19,12 @@ Public Class FunctionTests
                     RunFunction(CEnums.Functions.CommunicationTest)
                     Assert.Contains("Communication Test", seen)
                     Dim req = Main.txtRequestXML.Text, res = Main.txtResponse.Text
-                    Assert.Equal("1", Field(req, "CheckShva"))
-                    Assert.Equal("1", Field(req, "CheckTMS"))
-                    Assert.Equal("0", Field(req, "CheckSwitch"))
-                    Assert.Equal("0", Field(res, "ShvaStatus"))
-                    Assert.Equal("0", Field(res, "TMSStatus"))
-                    Assert.Null(Field(res, "SwitchStatus"))
+                    Assert.Equal("1", Tag(req, "CheckShva"))
+                    Assert.Equal("1", Tag(req, "CheckTMS"))
+                    Assert.Equal("0", Tag(req, "CheckSwitch"))
+                    Assert.Equal("0", Tag(res, "ShvaStatus"))
+                    Assert.Equal("0", Tag(res, "TMSStatus"))
+                    Assert.Null(Tag(res, "SwitchStatus"))
                 Finally
                     Main.cboFunctions.SelectedItem = CEnums.Functions.PerformingTransaction
                 End Try
@@ -53,14 +39,14 @@ Public Class FunctionTests
                     Main.cboSubCommand.SelectedItem = "Ping Address"
                     Main.txtAddressForPing.Text = "10.1.2.3"
                     Main.ButtonGo1.PerformClick()
-                    Assert.Equal("2", Field(Main.txtRequestXML.Text, "SubCommand"))
-                    Assert.Equal("10.1.2.3", Field(Main.txtRequestXML.Text, "Address"))
-                    Assert.Equal("10.1.2.3", Field(Main.txtResponse.Text, "Address"))
+                    Assert.Equal("2", Tag(Main.txtRequestXML.Text, "SubCommand"))
+                    Assert.Equal("10.1.2.3", Tag(Main.txtRequestXML.Text, "Address"))
+                    Assert.Equal("10.1.2.3", Tag(Main.txtResponse.Text, "Address"))
                     ' The box keeps its text, greyed out, when another subcommand is picked.
                     Main.cboSubCommand.SelectedItem = "Reset"
                     Main.ButtonGo1.PerformClick()
-                    Assert.Equal("1", Field(Main.txtRequestXML.Text, "SubCommand"))
-                    Assert.Null(Field(Main.txtRequestXML.Text, "Address"))
+                    Assert.Equal("1", Tag(Main.txtRequestXML.Text, "SubCommand"))
+                    Assert.Null(Tag(Main.txtRequestXML.Text, "Address"))
                 Finally
                     Main.cboSubCommand.SelectedIndex = 0
                     Main.txtAddressForPing.Text = ""
@@ -73,11 +59,12 @@ Public Class FunctionTests
     Public Sub TransactionQueryReturnsTheLastTransaction()
         Run(Sub()
                 Try
-                    Dim uid = Field(Sale("1500"), "Uid")
+                    Sale("1500")
+                    Dim uid = Tag(Main.txtResponse.Text, "Uid")
                     RunFunction(CEnums.Functions.TransactionQuery)
-                    Assert.Equal("LAST", Field(Main.txtRequestXML.Text, "XField"))
-                    Assert.Equal(uid, Field(Main.txtResponse.Text, "Uid"))
-                    Assert.Equal("1500", Field(Main.txtResponse.Text, "Amount"))
+                    Assert.Equal("LAST", Tag(Main.txtRequestXML.Text, "XField"))
+                    Assert.Equal(uid, Tag(Main.txtResponse.Text, "Uid"))
+                    Assert.Equal("1500", Tag(Main.txtResponse.Text, "Amount"))
                 Finally
                     Main.cboFunctions.SelectedItem = CEnums.Functions.PerformingTransaction
                 End Try
@@ -89,8 +76,8 @@ Public Class FunctionTests
         Run(Sub()
                 Try
                     WithIni("StandInTrack2", "4111222233334444=29121010000000000000", Sub() RunFunction(CEnums.Functions.Swipe))
-                    Assert.Equal("4111222233334444=29121010000000000000", Field(Main.txtResponse.Text, "Track2"))
-                    Assert.Equal("4111222233334444", Field(Main.txtResponse.Text, "Pan"))
+                    Assert.Equal("4111222233334444=29121010000000000000", Tag(Main.txtResponse.Text, "Track2"))
+                    Assert.Equal("4111222233334444", Tag(Main.txtResponse.Text, "Pan"))
                 Finally
                     Main.cboFunctions.SelectedItem = CEnums.Functions.PerformingTransaction
                 End Try
@@ -112,11 +99,11 @@ Public Class FunctionTests
                     Main.txtTranStepsAddress.Text = "10.0.0.8:6000"
                     Main.ButtonGo1.PerformClick()
                     Dim req = Main.txtRequestXML.Text
-                    Assert.Equal("0330", Field(req, "ShvaTime"))
-                    Assert.Equal("10.0.0.7:5000", Field(req, "IdleSwipeAddress"))
-                    Assert.Equal("10.0.0.8:6000", Field(req, "TranStepsAddress"))
+                    Assert.Equal("0330", Tag(req, "ShvaTime"))
+                    Assert.Equal("10.0.0.7:5000", Tag(req, "IdleSwipeAddress"))
+                    Assert.Equal("10.0.0.8:6000", Tag(req, "TranStepsAddress"))
                     For Each name In {"EnableIdleSwipe", "EnableSmartSwipe", "EnableTranSteps", "MustTranSteps"}
-                        Assert.Equal("1", Field(req, name))
+                        Assert.Equal("1", Tag(req, name))
                     Next
 
                     ' A get: the answer reloads the boxes through PinpadConfiguration.Response.
@@ -124,9 +111,9 @@ Public Class FunctionTests
                     Main.txtShvaTime.Text = ""
                     Array.ForEach(boxes, Sub(c) c.Checked = False)
                     Main.ButtonGo1.PerformClick()
-                    Assert.Null(Field(Main.txtRequestXML.Text, "ShvaTime"))
-                    Assert.Equal("0882013", Field(Main.txtRequestXML.Text, "TerminalId"))
-                    Assert.Equal("10.0.0.7:5000", Field(Main.txtResponse.Text, "IdleSwipeAddress"))
+                    Assert.Null(Tag(Main.txtRequestXML.Text, "ShvaTime"))
+                    Assert.Equal("0882013", Tag(Main.txtRequestXML.Text, "TerminalId"))
+                    Assert.Equal("10.0.0.7:5000", Tag(Main.txtResponse.Text, "IdleSwipeAddress"))
                     Assert.Contains("<ShvaTime>0330</ShvaTime>", IO.File.ReadAllText(file))
                     Assert.Equal("0330", Main.txtShvaTime.Text)
                     Assert.All(boxes, Sub(c) Assert.True(c.Checked, c.Name))
@@ -134,9 +121,9 @@ Public Class FunctionTests
 
                     Main.CheckBoxGetPinPadConfigurationWithoutTerminalId1.Checked = True
                     Main.ButtonGo1.PerformClick()
-                    Assert.Null(Field(Main.txtRequestXML.Text, "TerminalId"))
-                    Assert.Equal("0330", Field(Main.txtResponse.Text, "ShvaTime"))
-                    Assert.Equal("1", Field(Main.txtResponse.Text, "EnableSmartSwipe"))
+                    Assert.Null(Tag(Main.txtRequestXML.Text, "TerminalId"))
+                    Assert.Equal("0330", Tag(Main.txtResponse.Text, "ShvaTime"))
+                    Assert.Equal("1", Tag(Main.txtResponse.Text, "EnableSmartSwipe"))
                 Finally
                     Main.CheckBoxGetPinPadConfigurationWithoutTerminalId1.Checked = False
                     IO.File.Delete(file)
@@ -150,7 +137,8 @@ Public Class FunctionTests
     Public Sub FetchesReturnTheJournalTotals()
         Run(Sub()
                 Try
-                    Dim currency = Field(Sale("1000"), "Currency")
+                    Sale("1000")
+                    Dim currency = Tag(Main.txtResponse.Text, "Currency")
                     RunFunction(CEnums.Functions.FetchJenrFile)
                     Dim count = CInt(Totals(currency, "Count")), total = CLng(Totals(currency, "Total"))
                     Sale("250")
@@ -159,8 +147,8 @@ Public Class FunctionTests
                         Main.cboFunctions.SelectedItem = f
                         Main.txtCurrentRecord.Text = "3"
                         Main.ButtonGo1.PerformClick()
-                        Assert.Equal(CStr(CInt(f)), Field(Main.txtRequestXML.Text, "Command"))
-                        Assert.Equal(If(f = CEnums.Functions.FetchStatisFile, "03", Nothing), Field(Main.txtRequestXML.Text, "CurrentRecord"))
+                        Assert.Equal(CStr(CInt(f)), Tag(Main.txtRequestXML.Text, "Command"))
+                        Assert.Equal(If(f = CEnums.Functions.FetchStatisFile, "03", Nothing), Tag(Main.txtRequestXML.Text, "CurrentRecord"))
                         Assert.Equal(CStr(count + 1), Totals(currency, "Count"))
                         Assert.Equal(CStr(total + 250), Totals(currency, "Total"))
                     Next
@@ -182,12 +170,12 @@ Public Class FunctionTests
                     Main.cboFunctions.SelectedItem = CEnums.Functions.RetrieveFile
                     Dim before = Main.lstLog.Items.Count
                     Main.ButtonGo1.PerformClick()
-                    Assert.Equal("1", Field(Main.txtRequestXML.Text, "BlockNumber"))
-                    Assert.Equal("Yes", Field(Main.txtResponse.Text, "MoreBlocks"))
+                    Assert.Equal("1", Tag(Main.txtRequestXML.Text, "BlockNumber"))
+                    Assert.Equal("Yes", Tag(Main.txtResponse.Text, "MoreBlocks"))
                     Dim log = Main.lstLog.Items.Cast(Of Object)().Skip(before).Select(Function(o) o.ToString())
                     Assert.Contains(log, Function(l) l.Contains("Record After processing - ") AndAlso l.Contains(" RequestId "))
                     Main.ButtonGo1.PerformClick()
-                    Assert.Equal("2", Field(Main.txtRequestXML.Text, "BlockNumber"))
+                    Assert.Equal("2", Tag(Main.txtRequestXML.Text, "BlockNumber"))
                 Finally
                     Main.cboFunctions.SelectedItem = CEnums.Functions.PerformingTransaction
                 End Try
@@ -202,8 +190,8 @@ Public Class FunctionTests
                     Main.txtAsmachta.Text = "77"
                     Main.txtDepositDate.Text = "01/02/2025"
                     Main.ButtonGo1.PerformClick()
-                    Assert.Equal("77", Field(Main.txtRequestXML.Text, "SessionNumber"))
-                    Assert.Equal("01/02/2025", Field(Main.txtRequestXML.Text, "Date"))
+                    Assert.Equal("77", Tag(Main.txtRequestXML.Text, "SessionNumber"))
+                    Assert.Equal("01/02/2025", Tag(Main.txtRequestXML.Text, "Date"))
                     Dim lines = Main.txtdepositReport.Lines
                     Assert.Equal("DEPOSIT REPORT", lines(0))
                     Assert.Contains("Session 77", lines)

@@ -64,9 +64,7 @@ Public Class IsoRecordTests
                 Assert.Equal(1, Main.listBoxBase64.Items.Count)
                 Clipboard.SetText("This text is no ISO 8583 record")
                 Main.ButtonAddTranFromClipboard.PerformClick()
-                ' Mono's message box draws its text itself, so it is read from the box's field.
-                Dim shown As New List(Of String)
-                CloseNextDialog(, Sub(f) shown.Add(CStr(f.GetType().GetField("msgbox_text", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).GetValue(f))))
+                Dim shown = CloseNextDialog()
                 Main.listBoxBase64.SelectedIndex = 1
                 Assert.Contains(shown, Function(t) t.Contains("Ensure that the record is a valid ISO8583."))
                 Assert.Equal(0, Main.DataGridView1.Rows.Count)

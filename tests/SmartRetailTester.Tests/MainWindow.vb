@@ -71,6 +71,9 @@ Public Module MainWindow
                                            timer.Stop()
                                            seen.Add(f.Text)
                                            seen.AddRange(AllTexts(f))
+                                           ' Mono's message box draws its text itself and keeps it in a field.
+                                           Dim boxText = f.GetType().GetField("msgbox_text", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance)
+                                           If boxText IsNot Nothing Then seen.Add(CStr(boxText.GetValue(f)))
                                            fill?.Invoke(f)
                                            f.DialogResult = result
                                            f.Close()
@@ -85,6 +88,21 @@ Public Module MainWindow
     Public Function AllTexts(parent As Control) As IEnumerable(Of String)
         Return parent.Controls.Cast(Of Control)().SelectMany(Function(c) {c.Text}.Concat(AllTexts(c)))
     End Function
+
+    ''' <summary>The value of the first element of that name in the XML text; Nothing if none.</summary>
+    Public Function Tag(xml As String, name As String) As String
+        Dim m = Text.RegularExpressions.Regex.Match(xml, "<" & name & ">([^<]*)</" & name & ">")
+        Return If(m.Success, m.Groups(1).Value, Nothing)
+    End Function
+
+    ''' <summary>Runs a transaction of the amount from the Main tab, as Regular.</summary>
+    Public Sub Sale(amount As String)
+        Main.MyTabControl.SelectedTab = Main.TabMain
+        Main.cboFunctions.SelectedItem = CEnums.Functions.PerformingTransaction
+        Main.comboBox_Mti_Language.SelectedValue = CEnums.Mti.Regular
+        Main.txtAmount.Text = amount
+        Main.ButtonGo1.PerformClick()
+    End Sub
 
     ''' <summary>Picks a function in the main list and presses Go.</summary>
     Public Sub RunFunction(code As CEnums.Functions)

@@ -28,11 +28,10 @@ Public Class SettingsTests
                                      End Sub)
     End Sub
 
-    ' The text of the next message box (Mono draws it, so no control holds it).
+    ' The text of the next message box.
     Private Shared Function NextMessage() As Func(Of String)
-        Dim text As String = Nothing
-        CloseNextDialog(DialogResult.OK, Sub(f) text = CStr(f.GetType().GetField("msgbox_text", Hidden).GetValue(f)))
-        Return Function() text
+        Dim seen = CloseNextDialog()
+        Return Function() seen.LastOrDefault()
     End Function
 
     Private Shared Function Saved() As CGeneralOptions

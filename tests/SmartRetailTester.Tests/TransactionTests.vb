@@ -1,26 +1,4 @@
-Imports System.Text.RegularExpressions
-
 Public Class TransactionTests
-    ''' <summary>Runs a transaction of the amount from the Main tab, as Regular.</summary>
-    Private Shared Sub Sale(amount As String)
-        Main.MyTabControl.SelectedTab = Main.TabMain
-        Main.cboFunctions.SelectedItem = CEnums.Functions.PerformingTransaction
-        Main.comboBox_Mti_Language.SelectedValue = CEnums.Mti.Regular
-        Main.txtAmount.Text = amount
-        Main.ButtonGo1.PerformClick()
-    End Sub
-
-    Private Shared Function Tag(xml As String, name As String) As String
-        Dim m = Regex.Match(xml, "<" & name & ">([^<]*)</" & name & ">")
-        Return If(m.Success, m.Groups(1).Value, Nothing)
-    End Function
-
-    ''' <summary>A message box draws its text itself (Mono keeps it in a field): no label to read.</summary>
-    Private Shared Function MessageText(box As Form) As String
-        Dim field = box.GetType().GetField("msgbox_text", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance)
-        Return If(field Is Nothing, String.Join(" ", AllTexts(box)), CStr(field.GetValue(box)))
-    End Function
-
     <Fact>
     Public Sub GoShowsRequestResponseAndReceipts()
         Run(Sub()
@@ -94,10 +72,9 @@ Public Class TransactionTests
                     Dim response = Main.txtSimpleResponse.Text
                     Main.MyTabControl.SelectedTab = Main.TabSimple
                     Main.txtSimpleAmount.Text = "12a"
-                    Dim message As String = Nothing
-                    CloseNextDialog(fill:=Sub(f) message = MessageText(f))
+                    Dim message = CloseNextDialog()
                     Main.ButtonGo8.PerformClick()
-                    Assert.Equal("סכום עסקה לשידור לא תקין", message)
+                    Assert.Contains("סכום עסקה לשידור לא תקין", message)
                     Assert.Equal(response, Main.txtSimpleResponse.Text)
                 Finally
                     Main.txtSimpleAmount.Text = "100"
