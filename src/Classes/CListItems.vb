@@ -1,82 +1,76 @@
 Namespace Classes
     ''' <summary>
-    ''' The items of the main window's lists: a value and the text shown for it.
+    ''' An item of the main window's lists: a value and the text shown for it.
     ''' </summary>
-    Public Class cTransactionType
-        Public ReadOnly Property TransactionType As CEnums.TransactionTypes
+    Public MustInherit Class CListItem
         Private ReadOnly _text As String
-        Public Sub New(value As CEnums.TransactionTypes, text As String)
-            TransactionType = value
+        Protected Sub New(text As String)
             _text = text
         End Sub
         Public Overrides Function ToString() As String
             Return _text
         End Function
+    End Class
+
+    Public Class cTransactionType
+        Inherits CListItem
+        Public ReadOnly Property TransactionType As CEnums.TransactionTypes
+        Public Sub New(value As CEnums.TransactionTypes, text As String)
+            MyBase.New(text)
+            TransactionType = value
+        End Sub
     End Class
 
     Public Class CCreditTerm
+        Inherits CListItem
         Public ReadOnly Property CreditTerm As CEnums.EnuCreditTerms
-        Private ReadOnly _text As String
         Public Sub New(value As CEnums.EnuCreditTerms, text As String)
+            MyBase.New(text)
             CreditTerm = value
-            _text = text
         End Sub
-        Public Overrides Function ToString() As String
-            Return _text
-        End Function
     End Class
 
     Public Class CCurrencyCode
+        Inherits CListItem
         Public ReadOnly Property CurrencyCode As CEnums.EnuCurrencyCode
-        Private ReadOnly _text As String
         Public Sub New(value As CEnums.EnuCurrencyCode, text As String)
+            MyBase.New(text)
             CurrencyCode = value
-            _text = text
         End Sub
-        Public Overrides Function ToString() As String
-            Return _text
-        End Function
     End Class
 
     Public Class cJCode
+        Inherits CListItem
         Public ReadOnly Property JCode As CEnums.EnuJCodes
-        Private ReadOnly _text As String
         Public Sub New(value As CEnums.EnuJCodes, text As String)
+            MyBase.New(text)
             JCode = value
-            _text = text
         End Sub
-        Public Overrides Function ToString() As String
-            Return _text
-        End Function
     End Class
 
     Public Class CDeviceType
+        Inherits CListItem
         Public ReadOnly Property DeviceType As CEnums.EnuDeviceType
         Public ReadOnly Property Description As String
         Public Sub New(value As CEnums.EnuDeviceType, text As String)
+            MyBase.New(text)
             DeviceType = value
             Description = text
         End Sub
-        Public Overrides Function ToString() As String
-            Return Description
-        End Function
     End Class
 
     Public Class CSerialPortSpeed
+        Inherits CListItem
         Public ReadOnly Property Speed As CEnums.EnuSerialPortSpeed
-        Private ReadOnly _text As String
         Public Sub New(value As CEnums.EnuSerialPortSpeed, text As String)
+            MyBase.New(text)
             Speed = value
-            _text = text
         End Sub
         ''' <summary>
         ''' The speed code the PCL library takes: the enum's value.
         ''' </summary>
         Public Function NumericCode() As Short
             Return CShort(Speed)
-        End Function
-        Public Overrides Function ToString() As String
-            Return _text
         End Function
     End Class
 
