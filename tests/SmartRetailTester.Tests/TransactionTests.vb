@@ -104,6 +104,19 @@ Public Class TransactionTests
                 Main.txtRequestXML.Text = "<Request>4</Request>  "
                 Main.ButtonRunXml.PerformClick()
                 Assert.Equal(response, Main.txtResponse.Text)
+
+                ' A request that does not parse is refused as such, whichever function is picked.
+                Dim functions = [Enum].GetValues(GetType(CEnums.Functions)).Cast(Of CEnums.Functions)().Skip(1).ToList()
+                Dim shown As New List(Of String)
+                For Each f In functions
+                    Main.cboFunctions.SelectedItem = f
+                    Main.lblErrorHandler.Text = ""
+                    Main.txtRequestXML.Text = "<Request><Command>1</Command>"
+                    Main.ButtonRunXml.PerformClick()
+                    shown.Add(f & ": " & Main.lblErrorHandler.Text)
+                Next
+                Main.cboFunctions.SelectedItem = CEnums.Functions.PerformingTransaction
+                Assert.Equal(functions.Select(Function(f) f & ": Response parse error"), shown)
             End Sub)
     End Sub
 

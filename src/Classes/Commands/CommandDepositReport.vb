@@ -46,6 +46,7 @@ Namespace Classes.Commands
                 Opener.AddToLog(ex.Message, True)
                 rc = ErrorCode.CoreGeneralError
             End Try
+            If rc <> ErrorCode.Succeeded Then Return rc
 
             ResponseXML = _output.Xml
             rc = ParseResponseXml()
@@ -67,6 +68,7 @@ Namespace Classes.Commands
                 Opener.AddToLog(ex.Message, True)
                 rc = ErrorCode.CoreGeneralError
             End Try
+            If rc <> ErrorCode.Succeeded Then Return rc
             ResponseXML = response
             rc = ParseResponseXml()
             If rc = ErrorCode.Succeeded Then

@@ -98,6 +98,7 @@ Namespace Classes.Commands
                 Opener.AddToLog(ex.Message, True)
                 rc = ErrorCode.CoreGeneralError
             End Try
+            If rc <> ErrorCode.Succeeded Then Return rc
             ResponseXML = response
             rc = ParseResponseXml()
             If rc = ErrorCode.Succeeded Then

@@ -32,11 +32,8 @@ Namespace Classes.Commands
             _pFunctionInput = FunctionInput
             ' D2 pads to at least two digits: 3 gives "03", 12 stays "12", and 123 stays "123".
             _input.CurrentRecord = _pFunctionInput.CurrentRecord.ToString("D2")
-            ' An existing RequestId is kept. A new stamp is taken only when none is set, so a
-            ' reused _input keeps its ID across calls.
-            If String.IsNullOrEmpty(_input.RequestId) Then
-                _input.RequestId = Now.ToString("yyyyMMddHHmmss")
-            End If
+            ' A new stamp is taken on every call, so a reused _input does not send an old ID.
+            _input.RequestId = Now.ToString("yyyyMMddHHmmss")
             _input.TerminalId = UtilsLib.UtilsL.ConfigIniValue(UtilsLib.UtilsL.ConfigIniType.TerminalID, "")
             _input.TermNo = _pFunctionInput.TermNo
             Opener.ClearOutputFields()
@@ -105,6 +102,7 @@ Namespace Classes.Commands
                 Opener.AddToLog(ex.Message, True)
                 rc = ErrorCode.CoreGeneralError
             End Try
+            If rc <> ErrorCode.Succeeded Then Return rc
             ResponseXML = response
             rc = ParseResponseXml()
             If rc = ErrorCode.Succeeded Then

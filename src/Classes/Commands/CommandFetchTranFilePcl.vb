@@ -42,12 +42,11 @@ Namespace Classes.Commands
             _input.RequestId = Now.ToString("yyyyMMddHHmmss")
             Opener.ClearOutputFields()
             Opener.AddToLog(GetXml(), True)
-            ' rc keeps its default unless GetTranFile throws. The library result inside
-            ' GetTranFile is shown on screen, not returned here.
+            ' rc is the library result of GetTranFile, or CoreGeneralError when it throws.
             Dim rc As Short
             Try
                 If _pFunctionInput.IsBuildXmlOnly Then Return 0
-                GetTranFile()
+                rc = GetTranFile()
                 ResponseXML = _output.Xml
             Catch ex As Exception
                 Opener.AddToLog(ex.Message, True)
@@ -84,6 +83,7 @@ Namespace Classes.Commands
                 Opener.AddToLog(ex.Message, True)
                 rc = ErrorCode.CoreGeneralError
             End Try
+            If rc <> ErrorCode.Succeeded Then Return rc
             ResponseXML = response
             rc = ParseResponseXml()
             If rc = ErrorCode.Succeeded Then
@@ -133,7 +133,7 @@ Namespace Classes.Commands
                 Return ErrorCode.CoreParseError
             End Try
         End Function
-        Private Sub GetTranFile()
+        Private Function GetTranFile() As Integer
             ' Convert.ToInt16 throws on non-numeric text or on values outside -32768..32767, and
             ' Execute turns that into CoreGeneralError.
             Dim currRecord As Short = Convert.ToInt16(_input.CurrentRecord)
@@ -157,7 +157,8 @@ Namespace Classes.Commands
                     Opener.AddToListTranBox(record)
                 Next
             End If
-        End Sub
+            Return rc
+        End Function
     End Class
 
 End Namespace

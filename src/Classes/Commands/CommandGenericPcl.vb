@@ -132,6 +132,7 @@ Namespace Classes.Commands
                 Globals.Opener.AddToLog(ex.Message, True)
                 err = 20023
             End Try
+            If err <> 0 Then Return err
 
             'Parse the received message
             ResponseXML = result

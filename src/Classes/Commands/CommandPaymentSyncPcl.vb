@@ -155,6 +155,7 @@ Namespace Classes.Commands
                 Globals.Opener.AddToLog(ex.Message, True)
                 err = 20023
             End Try
+            If err <> 0 Then Return err
 
             ResponseXML = result
 

@@ -164,8 +164,7 @@ Namespace Classes.Commands
                 err = 20023
             End Try
 
-            ' Unlike the other commands, this version returns a send error before trying to parse
-            ' the result.
+            ' A send error is returned before trying to parse the result.
             If (Not err = 0) Then
                 Return err
             End If

@@ -62,10 +62,8 @@ Namespace Classes.Commands
             _input.FileName = Globals.Opener.comboBox_RetrieveFileName_ServiceId.SelectedItem.Value
             _input.BlockSize = 1024
             ' The first Execute asks for block 1 and the second for block 2. The counter advances
-            ' even in build-only mode or when the send fails.
+            ' only once the block was sent, not in build-only mode or when the send fails.
             _input.BlockNumber = _inputBlockNumberExecute
-
-            _inputBlockNumberExecute = _inputBlockNumberExecute + 1
 
             Globals.Opener.ClearOutputFields()
             Globals.Opener.AddToLog(GetXml(), True)
@@ -87,6 +85,7 @@ Namespace Classes.Commands
             If err <> 0 Then
                 Return err
             End If
+            _inputBlockNumberExecute = _inputBlockNumberExecute + 1
 
             ' Parse the received message
             ResponseXML = _globalObj.Xml
@@ -111,37 +110,37 @@ Namespace Classes.Commands
 
                 element = doc.Element("MoreBlocks")
                 If Not element Is Nothing Then
-                    ' Block data is logged only while MoreBlocks is "Yes". A response without
-                    ' MoreBlocks, or with any other value, logs nothing.
+                    ' Block data is logged for every block, the last one (MoreBlocks "No")
+                    ' included. A response without MoreBlocks logs nothing.
                     If element.Value = "Yes" Then
                         ' Increment the block number to retrieve the next block.
                         _input.BlockNumber = _inputBlockNumberParseResponseXml
                         _inputBlockNumberParseResponseXml = _inputBlockNumberParseResponseXml + 1
+                    End If
 
-                        'Take the next block from the XML into the record.
-                        element = doc.Element("Base64")
-                        If Not element Is Nothing Then
-                            ' When Base64 is "Yes", the block is decoded and the bytes are read as
-                            ' UTF-16 through Encoding.Unicode.
-                            If element.Value = "Yes" Then
-                                element = doc.Element("BlockData")
-                                If Not element Is Nothing Then
-                                    Globals.Opener.AddToLog(String.Format("Record before processing - {0}", element.Value), True)
-                                    Dim data As Byte() = EvtetecPayment.Record.DecodeBase64(element.Value)
-                                    ' Convert the bytes to string.
-                                    Dim decodedString = Text.Encoding.Unicode.GetString(data)
-
-                                    Globals.Opener.AddToLog(String.Format("Record After processing - {0}", decodedString.Substring(0, decodedString.Length)), True)
-
-                                End If
-                            End If
-                        End If
-
-                        If element.Value = "No" Then
+                    'Take the next block from the XML into the record.
+                    element = doc.Element("Base64")
+                    If Not element Is Nothing Then
+                        ' When Base64 is "Yes", the block is decoded and the bytes are read as
+                        ' UTF-16 through Encoding.Unicode.
+                        If element.Value = "Yes" Then
                             element = doc.Element("BlockData")
                             If Not element Is Nothing Then
-                                Globals.Opener.AddToLog(String.Format("Record before processing-{0}; Record after processing-{1}", element.Value, element.Value.Substring(0, element.Value.Length)), True)
+                                Globals.Opener.AddToLog(String.Format("Record before processing - {0}", element.Value), True)
+                                Dim data As Byte() = EvtetecPayment.Record.DecodeBase64(element.Value)
+                                ' Convert the bytes to string.
+                                Dim decodedString = Text.Encoding.Unicode.GetString(data)
+
+                                Globals.Opener.AddToLog(String.Format("Record After processing - {0}", decodedString.Substring(0, decodedString.Length)), True)
+
                             End If
+                        End If
+                    End If
+
+                    If doc.Element("Base64")?.Value = "No" Then
+                        element = doc.Element("BlockData")
+                        If Not element Is Nothing Then
+                            Globals.Opener.AddToLog(String.Format("Record before processing-{0}; Record after processing-{1}", element.Value, element.Value.Substring(0, element.Value.Length)), True)
                         End If
                     End If
                 End If
@@ -174,7 +173,6 @@ Namespace Classes.Commands
                 w.WriteElementString("Filename", pFunctionInput.FileName)
                 w.WriteElementString("BlockNumber", pFunctionInput.BlockNumber)
                 w.WriteElementString("BlockSize", pFunctionInput.BlockSize)
-                w.WriteElementString("BlockNumber", pFunctionInput.BlockNumber)
 
                 w.WriteElementString("RequestId", RequestId)
 
@@ -199,6 +197,7 @@ Namespace Classes.Commands
                 Globals.Opener.AddToLog(ex.Message, True)
                 err = 20023
             End Try
+            If err <> 0 Then Return err
 
             ResponseXML = result
 

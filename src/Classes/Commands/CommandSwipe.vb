@@ -82,6 +82,7 @@ Namespace Classes.Commands
                 ' Any exception during the send is logged and becomes 20023.
                 err = 20023
             End Try
+            If err <> 0 Then Return err
 
             'Parse the received message
             ResponseXML = _output.Xml
@@ -109,6 +110,7 @@ Namespace Classes.Commands
                 Globals.Opener.AddToLog(ex.Message, True)
                 err = 20023
             End Try
+            If err <> 0 Then Return err
 
             'Parse the received message
             ResponseXML = result
