@@ -93,7 +93,7 @@ Namespace Classes
         ''' </summary>
         Public Function BuildUserDataField() As Integer
             If AutoBuildUserDataField AndAlso String.IsNullOrEmpty(XField) Then
-                XField = UtilsLib.UtilsL.ConfigIniValue(UtilsLib.UtilsL.ConfigIniType.TerminalId, "") & TermNo.ToString("000") & Now.ToString("yyMMddHHss")
+                XField = UtilsLib.UtilsL.ConfigIniValue(UtilsLib.UtilsL.ConfigIniType.TerminalId, "") & TermNo.ToString("000") & Now.ToString("yyMMddHHmmss")
             End If
             Return 0
         End Function

@@ -364,7 +364,7 @@ Partial Public Class FrmMain
             Try
                 Return Convert.ToInt32(inputStr)
             Catch ex As Exception
-                Return 1
+                Throw
             End Try
         End If
     End Function
@@ -373,7 +373,7 @@ Partial Public Class FrmMain
 
         'Note: that this function modifies _functionInput
         Try
-            ' Empty numeric fields become 0.
+            ' Empty numeric fields become 0, and text that is no number returns 20006.
             pFunctionInput.Amount = ConvertToInt32(txtAmount.Text)
             pFunctionInput.StarsAmount = ConvertToInt32(txtStarsAmount.Text)
             pFunctionInput.AuthorizationNumber = txtAuthorizationNumber.Text.Trim()
@@ -516,11 +516,14 @@ Partial Public Class FrmMain
                 Return returnCode
             End If
 
+            ' The card dialog's track 2, when it is shown, takes the place of the box's.
+            pFunctionInput.Track2 = txtTrack2.Text
             If RegistryManager.GeneralOptions.InterfaceType = CEnums.EnuInterface.InterfaceWS AndAlso pFunctionInput.ApiFunctionCode = CEnums.Functions.PerformingTransaction Then
 
                 Dim frm As New FrmCreditCard()
                 frm.ShowDialog()
                 pFunctionInput.Track2 = frm.Track2
+                frm.Dispose()
             End If
 
             ' An empty ordinal record becomes "0". Non-numeric text makes CInt throw, which
@@ -534,7 +537,6 @@ Partial Public Class FrmMain
             If String.IsNullOrEmpty(txtID.Text) = False Then
                 pFunctionInput.Id = CInt(txtID.Text)
             End If
-            pFunctionInput.Track2 = txtTrack2.Text
 
             If pFunctionInput.ApiFunctionCode = CEnums.Functions.CommunicationTest Then
                 Dim pinForm = New CheckPinPadCommunicationForm(pFunctionInput)

@@ -44,11 +44,9 @@ Namespace Forms
         ''' </summary>
         Private _generalPath As Object = ConfigIniValue(ConfigIniType.GeneralPath)
         ''' <summary>
-        ''' This uses plain concatenation, not Path.Combine, so GeneralPath must end with a
-        ''' separator. For example, "C:\Gen" gives "C:\GenTester\", but "C:\Gen\" gives
-        ''' "C:\Gen\Tester\".
+        ''' GeneralPath with or without a closing separator gives its Tester folder.
         ''' </summary>
-        Private _testerPath As Object = _generalPath + "Tester\"
+        Private _testerPath As Object = Path.Combine(CStr(_generalPath), "Tester\")
         Private _lastSignFile As String = Path.Combine(CStr(_testerPath), "Signature.Sig")
         Private _pathQaXml As Object = Path.Combine(CStr(_generalPath), "Qa.XML")
         Private _pQaFile As New cQaFile(Path.Combine(CStr(_pathQaXml)), lsvTest)

@@ -218,6 +218,7 @@ Partial Public Class FrmMain
                         ' Opener's left edge.
                         actionResult.Location = New System.Drawing.Point(Opener.Location.X + ((Opener.Bounds.Width - actionResult.Width) \ 2), Opener.Location.Y + ((Opener.Bounds.Height - actionResult.Height) \ 2))
                         actionResult.ShowDialog()
+                        actionResult.Dispose()
                     End If
                 End If
 
@@ -259,6 +260,7 @@ Partial Public Class FrmMain
     Private Sub LastTransactionToolStripMenuItem_Click(sender As Object, e As EventArgs) Handles LastTransactionToolStripMenuItem.Click
         Dim lastTras As New LastTransaction(LastTransString)
         lastTras.ShowDialog()
+        lastTras.Dispose()
     End Sub
     Public Sub ShowErrorHandler(errorMessage As String)
         Dim res As String = errorMessage

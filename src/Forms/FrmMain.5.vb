@@ -25,7 +25,7 @@ Partial Public Class FrmMain
     Private Sub cboFunctions_SelectedValueChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles cboFunctions.SelectedValueChanged
         ButtonGo1.Enabled = cboFunctions.SelectedItem <> Functions.None
         CheckBoxSetPinPadConfiguration1.Checked = False
-        txtXField.Text = UtilsL.ConfigIniValue(UtilsL.ConfigIniType.EvtetecPathOutput, "") & txtTermNo.Text & Now.ToString("yyMMddHHss")
+        txtXField.Text = UtilsL.ConfigIniValue(UtilsL.ConfigIniType.EvtetecPathOutput, "") & txtTermNo.Text & Now.ToString("yyMMddHHmmss")
         If cboFunctions.SelectedItem = Functions.PerformingTransaction Then
             chkSkipDoubleTranCheck.Enabled = True
             ' Card-inside-before is forced on and card-inside-after off only when J code index 3
@@ -125,7 +125,7 @@ Partial Public Class FrmMain
     End Sub
 
     Private Sub frmMain_KeyPress(ByVal sender As Object, ByVal e As System.Windows.Forms.KeyPressEventArgs) Handles Me.KeyPress
-        If e.KeyChar = ChrW(160) AndAlso e.KeyChar = ChrW(Keys.Escape) Then
+        If e.KeyChar = ChrW(160) OrElse e.KeyChar = ChrW(Keys.Escape) Then
             Application.Exit()
         End If
     End Sub
@@ -150,6 +150,7 @@ Partial Public Class FrmMain
             Dim lst As New SwipeListener(addr, port)
             lst.Show()
         Catch ex As Exception
+            MessageBox.Show(String.Format("Can't Start Server.{0} {1}", vbCrLf, ex.Message))
         End Try
     End Sub
 
@@ -369,7 +370,7 @@ Partial Public Class FrmMain
             ' The new ID is LastID plus one, padded to six digits. For example, LastID "000041"
             ' gives "000042", and LastID is then set to that same value.
             Dim sId As String = String.Format("{0:000000}", inextId + 1)
-            docFrag.InnerXml = "<Test><ID> " & sId & " </ID> <Description>" & textBoxSaveRequestToTests.Text & "</Description>" & txtRequestXML.Text & "</Test>"
+            docFrag.InnerXml = "<Test><ID> " & sId & " </ID> <Description>" & System.Security.SecurityElement.Escape(textBoxSaveRequestToTests.Text) & "</Description>" & txtRequestXML.Text & "</Test>"
             doc.DocumentElement.AppendChild(docFrag)
             Dim oTxtWriteSettings As New XmlWriterSettings
             With oTxtWriteSettings
@@ -445,7 +446,7 @@ Partial Public Class FrmMain
 
     ''' <summary>
     ''' Runs each selected test in turn as a transaction. The first test with an empty request ends
-    ''' the method.
+    ''' the run, and the Go buttons are put back.
     ''' </summary>
     Private Sub GoQa()
         cboFunctions.SelectedIndex = 1
@@ -462,7 +463,7 @@ Partial Public Class FrmMain
             For Each s As DataGridViewRow In getSelectedRows
                 txtQARequest.Text = _pQaFile.GetTestRequestXML(s.Cells(0).Value.ToString)
                 If String.IsNullOrEmpty(txtQARequest.Text.Trim) Then
-                    Return
+                    Exit For
                 End If
                 txtRequestXML.Text = txtQARequest.Text
                 txtSimpleRequest.Text = txtQARequest.Text

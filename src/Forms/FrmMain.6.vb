@@ -285,7 +285,7 @@ Partial Public Class FrmMain
     End Sub
 
     Private Sub txtQAResponse_TextChanged(sender As Object, e As EventArgs) Handles txtQAResponse.TextChanged
-        If (ResponseReady()) Then
+        If (ResponseReady(txtQAResponse)) Then
             WebBrowser4.Visible = True
             WebBrowser4.Url = PrepareWebBrowserFile(_filenameResponseQaXml, txtQAResponse.Text)
         Else
@@ -315,20 +315,22 @@ Partial Public Class FrmMain
         If WebBrowser6.Visible Then WebBrowser6.Url = PrepareWebBrowserFile(_filenameResponseSimpleXml, txtSimpleResponse.Text)
     End Sub
 
-    Private Function ResponseReady() As Boolean
-        ' Either closing tag marks a complete response; the check is made on txtSimpleResponse.
-        Return txtSimpleResponse.Text.IndexOf("</EMV_Output>", StringComparison.Ordinal) > 0 Or txtSimpleResponse.Text.IndexOf("</Response>", StringComparison.Ordinal) > 0
+    Private Function ResponseReady(Optional box As TextBox = Nothing) As Boolean
+        ' Either closing tag marks a complete response; the check is made on the box given, else
+        ' on txtSimpleResponse.
+        box = If(box, txtSimpleResponse)
+        Return box.Text.IndexOf("</EMV_Output>", StringComparison.Ordinal) > 0 Or box.Text.IndexOf("</Response>", StringComparison.Ordinal) > 0
     End Function
 
     Private Sub txtRecordsPerReques_Leave(sender As Object, e As EventArgs) Handles txtRecordsPerRequest.Leave
 
         Dim data As String = txtRecordsPerRequest.Text.Trim
         ' Both checks use the value read before either assignment, which keeps the count between 1
-        ' and 5.
-        If (ConvertToInt32(data) > 5) Then
+        ' and 5. Text that is no number counts as 0.
+        If (Val(data) > 5) Then
             txtRecordsPerRequest.Text = "5"
         End If
-        If (ConvertToInt32(data) < 1) Then
+        If (Val(data) < 1) Then
             txtRecordsPerRequest.Text = "1"
         End If
 

@@ -134,10 +134,10 @@ Partial Public Class FrmMain
         End If
 
         Try
-            Dim fileStream As New FileStream(sFilename, FileMode.Open, FileAccess.Read)
-            Me.picSignature2.SizeMode = PictureBoxSizeMode.StretchImage ' Get rid of the holes
-            Me.picSignature2.Image = Image.FromStream(fileStream)
-            fileStream.Close()
+            Using fileStream As New FileStream(sFilename, FileMode.Open, FileAccess.Read)
+                Me.picSignature2.SizeMode = PictureBoxSizeMode.StretchImage ' Get rid of the holes
+                Me.picSignature2.Image = Image.FromStream(fileStream)
+            End Using
             Me.btnClearSignatureDisplay2.Enabled = True
         Catch ex As Exception
             Return -1

@@ -162,8 +162,8 @@ Partial Public Class FrmMain
             UpdateControls()
             UpdateControlsOnTabMoreFields()
 
-            ' CBool throws on an empty or non-numeric value. The outer Catch then silently skips
-            ' every later load step, leaving _onLoad unchanged.
+            ' CBool throws on an empty or non-numeric value. The outer Catch then skips every later
+            ' load step, leaving _onLoad unchanged, and shows the error.
             EvtetecPayment.GlobalObject.WithEvtetecPaymentService = CBool(ConfigIniValue(ConfigIniType.WithEvtetecPaymentService, ""))
 
             ' In service mode the USB COM port is "0" and SerialPort is passed "0", so the
@@ -180,9 +180,8 @@ Partial Public Class FrmMain
             UpdateStatusStrip()
             InitializeLsvTest()
             Amount = txtAmount.Text
-            ' The timestamp pattern yyMMddHHss has no minutes. txtTermNo still holds its designer
-            ' value here, because "001" is assigned later.
-            txtXField.Text = ConfigIniValue(ConfigIniType.TerminalId, "") & txtTermNo.Text & Now.ToString("yyMMddHHss")
+            ' txtTermNo still holds its designer value here, because "001" is assigned later.
+            txtXField.Text = ConfigIniValue(ConfigIniType.TerminalId, "") & txtTermNo.Text & Now.ToString("yyMMddHHmmss")
             DisableTabPages()
             ' Sizes the drop-down to show every item without scrolling, e.g. 8 items of 15 px give
             ' 120 px.
@@ -231,6 +230,7 @@ Partial Public Class FrmMain
             ' Index 1 requires cboFunctions to hold at least two items.
             cboFunctions.SelectedIndex = 1
         Catch ex As Exception
+            ShowErrorHandler(ex.Message)
         End Try
         PublicMessageFormShow(False)
     End Sub
@@ -290,7 +290,7 @@ Partial Public Class FrmMain
         Dim iWmiLocIndex As Integer = -1
         Dim iLocIndex As Integer = 0
         Dim ncount As Integer = 0
-        Dim iItemIndex As Integer = 0
+        Dim iItemIndex As Integer = -1
         DuringPopulation = True
         Try
             ' The combo gets its items only at the end. Any exception before that, such as a
@@ -345,7 +345,7 @@ Partial Public Class FrmMain
                 If SerialPortsDictionary.ContainsKey(ncount) Then Continue For
                 Dim strDevice As String
 
-                If ConnectedDevices.Count > 0 Then
+                If ConnectedDevices.Count > iLocIndex Then
                     ' The i-th unlisted port is paired with the i-th caption only by order.
                     ' Collection indexes start at 1, hence the +1.
                     strDevice = CStr(ConnectedDevices(iLocIndex + 1))

@@ -82,14 +82,14 @@ Public Class IsoRecordTests
                 Main.MyTabControl.SelectedIndex = 0
                 Main.cboFunctions.SelectedItem = CEnums.Functions.FetchTranFile
                 Dim results As New List(Of String)
-                For Each typed In {"9", "0", "3"}
+                For Each typed In {"9", "0", "3", "x"}
                     Main.txtRecordsPerRequest.Text = typed
                     Main.ActiveControl = Main.txtRecordsPerRequest
                     Main.ActiveControl = Main.txtCurrentRecord
                     results.Add(Main.txtRecordsPerRequest.Text)
                 Next
                 Main.cboFunctions.SelectedItem = CEnums.Functions.PerformingTransaction
-                Assert.Equal({"5", "1", "3"}, results)
+                Assert.Equal({"5", "1", "3", "1"}, results)
             End Sub)
     End Sub
 

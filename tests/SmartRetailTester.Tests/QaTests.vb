@@ -73,22 +73,22 @@ Public Class QaTests
                 Main.txtAmount.Text = "4321"
                 Main.btnBuildXmlOnly.PerformClick()
                 Main.MyTabControl.SelectedIndex = 9
-                Main.textBoxSaveRequestToTests.Text = "sale 43.21"
+                Main.textBoxSaveRequestToTests.Text = "sale 43.21 & <tip>"
                 Dim responses = Main.lstLog.Items.Cast(Of Object)().Count(Function(x) x.ToString().Contains("XML Response is"))
                 Dim msg = CloseNextDialog()
                 Main.buttonSaveRequestToTests.PerformClick()
                 Main.txtAmount.Text = amount
 
-                Assert.Contains("sale 43.21", msg)
+                Assert.Contains("sale 43.21 & <tip>", msg)
                 Assert.Equal(responses, Main.lstLog.Items.Cast(Of Object)().Count(Function(x) x.ToString().Contains("XML Response is")))
                 Dim root = XDocument.Load(QaPath).Root
                 Dim saved = root.Elements("Test").Last()
                 Assert.Equal("000002", saved.Element("ID").Value.Trim())
-                Assert.Equal("sale 43.21", saved.Element("Description").Value)
+                Assert.Equal("sale 43.21 & <tip>", saved.Element("Description").Value)
                 Assert.Equal("4321", saved.Element("Request").Element("Amount").Value)
                 Assert.Equal("000002", root.Element("LastID").Value)
                 Assert.Equal("2", root.Element("NumberOfTests").Value)
-                Assert.Equal({"000001", "000002"}, GridTests().Keys)
+                Assert.Equal({"first", "sale 43.21 & <tip>"}, GridTests().Values)
                 Assert.True(Main.lsvTest.Rows(1).Selected)
                 Assert.Equal(9, Main.MyTabControl.SelectedIndex)
                 Assert.Equal("", Main.textBoxSaveRequestToTests.Text)
@@ -113,6 +113,20 @@ Public Class QaTests
                 Assert.Equal({"303"}, AmountsSent(Sub() ContextMenu(2, Main.RunToolStripMenuItem)))
                 SelectRows(1)
                 Assert.Equal({"202"}, AmountsSent(Sub() RaiseOnGrid("OnDoubleClick", EventArgs.Empty)))
+
+                ' The response view follows the QA box, whatever the Simple tab's box holds.
+                Main.txtQAResponse.Text = ""
+                Main.txtSimpleResponse.Text = ""
+                Main.txtQAResponse.Text = Main.txtResponse.Text
+                Assert.True(Main.WebBrowser4.Visible)
+
+                ' A test whose request was taken out of the file ends the run, and Go is put back.
+                Dim doc = XDocument.Load(QaPath)
+                doc.Root.Elements("Test").ElementAt(1).Element("Request").Remove()
+                doc.Save(QaPath)
+                SelectRows(1)
+                Main.ButtonGo9.PerformClick()
+                Assert.Equal("Go", Main.ButtonGo1.Text)
             End Sub)
     End Sub
 

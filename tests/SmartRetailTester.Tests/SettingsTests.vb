@@ -79,6 +79,12 @@ Public Class SettingsTests
                     Assert.Equal("10.0.0.4", Options.POSIPAddress)
                     Assert.Equal("10.0.0.4", Saved().POSIPAddress)
                     Assert.Equal("WS Settings", Main.grpConnection.Text)
+
+                    ' Over the web service a transaction takes the track 2 typed in the card dialog.
+                    Main.txtTrack2.Text = ""
+                    CloseNextDialog(DialogResult.OK, Sub(f) DirectCast(f, FrmCreditCard).txtTrack2.Text = "4580000000000001=3012")
+                    Sale("100")
+                    Assert.Equal("4580000000000001=3012", Classes.Globals.FunctionInput.Track2)
                 Finally
                     PutOptionsBack()
                 End Try

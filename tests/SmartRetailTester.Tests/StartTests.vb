@@ -10,6 +10,14 @@ Public Class StartTests
                 Assert.Equal("Terminal ID: 0882013", Main.StatusBarTerminalId.Text)
                 Assert.Equal("Interface: Direct PCL", Main.StatusBarInterface.Text)
                 Assert.Equal("Device: iCT", Main.StatusBarDevice.Text)
+
+                ' A load step that fails is shown, not passed over in silence.
+                WithIni("WithEvtetecPaymentService", "yes", Sub()
+                                                               Dim second As New FrmMain()
+                                                               second.Show()
+                                                               second.Hide()
+                                                               Assert.NotEqual("", second.lblErrorHandler.Text)
+                                                           End Sub)
             End Sub)
     End Sub
 End Class

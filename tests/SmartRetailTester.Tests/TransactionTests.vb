@@ -143,12 +143,16 @@ Public Class TransactionTests
     End Sub
 
     <Fact>
-    Public Sub ZeroTimeoutIsRefusedBeforeSending()
+    Public Sub ZeroTimeoutOrAnAmountThatIsNoNumberIsRefusedBeforeSending()
         Run(Sub()
                 Sale("200")
                 Dim response = Main.txtResponse.Text
                 WithIni("Timeout", "0", Sub() Main.ButtonGo1.PerformClick())
                 Assert.Equal("Timeout setting must be greater than zero", Main.lblErrorHandler.Text)
+                Assert.Equal(response, Main.txtResponse.Text)
+
+                Sale("12a")
+                Assert.Equal("Invalid input field", Main.lblErrorHandler.Text)
                 Assert.Equal(response, Main.txtResponse.Text)
             End Sub)
     End Sub
