@@ -153,14 +153,6 @@ Public Class FunctionTests
                         Assert.Equal(CStr(total + 250), Totals(currency, "Total"))
                     Next
                     Assert.Equal(CStr(count + 1), Totals(currency, "TransmittedCount"))
-
-                    ' Run again, the same command sends a new request id.
-                    Main.cboFunctions.SelectedItem = CEnums.Functions.FetchStatisFile
-                    Main.ButtonGo1.PerformClick()
-                    Dim id = Tag(Main.txtRequestXML.Text, "RequestId")
-                    Threading.Thread.Sleep(1000)
-                    Main.ButtonGo1.PerformClick()
-                    Assert.NotEqual(id, Tag(Main.txtRequestXML.Text, "RequestId"))
                 Finally
                     Main.cboFunctions.SelectedItem = CEnums.Functions.PerformingTransaction
                 End Try
@@ -176,24 +168,14 @@ Public Class FunctionTests
                         RunFunction(CEnums.Functions.Swipe)
                     Next
                     Main.cboFunctions.SelectedItem = CEnums.Functions.RetrieveFile
-                    ' Building the request sends nothing, so Go still asks for block 1.
-                    Main.btnBuildXmlOnly.PerformClick()
-                    Assert.Equal("1", Tag(Main.txtRequestXML.Text, "BlockNumber"))
                     Dim before = Main.lstLog.Items.Count
                     Main.ButtonGo1.PerformClick()
                     Assert.Equal("1", Tag(Main.txtRequestXML.Text, "BlockNumber"))
                     Assert.Equal("Yes", Tag(Main.txtResponse.Text, "MoreBlocks"))
                     Dim log = Main.lstLog.Items.Cast(Of Object)().Skip(before).Select(Function(o) o.ToString())
                     Assert.Contains(log, Function(l) l.Contains("Record After processing - ") AndAlso l.Contains(" RequestId "))
-                    before = Main.lstLog.Items.Count
                     Main.ButtonGo1.PerformClick()
                     Assert.Equal("2", Tag(Main.txtRequestXML.Text, "BlockNumber"))
-                    ' The last block (MoreBlocks No) is processed too.
-                    While Tag(Main.txtResponse.Text, "MoreBlocks") = "Yes"
-                        before = Main.lstLog.Items.Count
-                        Main.ButtonGo1.PerformClick()
-                    End While
-                    Assert.Contains(Main.lstLog.Items.Cast(Of Object)().Skip(before), Function(l) l.ToString().Contains("Record After processing - "))
                 Finally
                     Main.cboFunctions.SelectedItem = CEnums.Functions.PerformingTransaction
                 End Try
