@@ -3,7 +3,7 @@ Namespace Forms
 Partial Class FrmMain
     Inherits System.Windows.Forms.Form
 
-    'Required by the Windows Form Designer (Dispose is in FrmMain.3.vb)
+    'Required by the Windows Form Designer (Dispose is in FrmMain.Setup.vb)
     Private components As System.ComponentModel.IContainer
 
     'NOTE: The following procedure is required by the Windows Form Designer
