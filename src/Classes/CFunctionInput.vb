@@ -83,7 +83,7 @@ Namespace Classes
         Public Property IndexPayment As CEnums.IndexPayment
         Public Property PanEntryModeEntryMode As CEnums.Enu_PanEntryMode_EntryMode
         Public Property Mti As CEnums.Mti
-        Public Property ShvaTimerTyper As CEnums.ShvaTimerType
+        Public Property ShvaTimerType As CEnums.ShvaTimerType
         Public Property SubCommand As CEnums.SubCommand
         Public Property SignatureType As CEnums.EnuSignatureType
 

@@ -30,7 +30,7 @@ Namespace Classes
             End Get
         End Property
 
-        Public Shared Function Get1(key As String, defaultValue As String) As String
+        Public Shared Function GetText(key As String, defaultValue As String) As String
             Dim text As String = Nothing
             If key IsNot Nothing AndAlso Items.TryGetValue(key.Trim(), text) Then Return text
             Return defaultValue
@@ -50,7 +50,7 @@ Namespace Classes
             End Try
             Return SimpleElement.Replace(xml,
                 Function(m As Match)
-                    Dim text = Get1(m.Groups(1).Value & m.Groups(3).Value, "")
+                    Dim text = GetText(m.Groups(1).Value & m.Groups(3).Value, "")
                     If text = "" Then Return m.Value
                     Return m.Value & "<!-- " & text.Replace("--", "- -").TrimEnd("-"c) & " -->"
                 End Function)

@@ -44,7 +44,7 @@ Namespace Classes
 
         Public Class ErrorHandler
             Public Shared Function GetResultDescription(code As Integer) As String
-                Return DictionaryHelp.Get1("ResultCode" & code, "Unknown error")
+                Return DictionaryHelp.GetText("ResultCode" & code, "Unknown error")
             End Function
 
             Public Shared Sub HandleError(code As Integer)

@@ -86,7 +86,7 @@ Namespace Classes
             End Try
         End Function
 
-        Public Function RenameRequestXMLDecsription(id As String, description As String) As Integer
+        Public Function RenameRequestXMLDescription(id As String, description As String) As Integer
             Try
                 Dim doc = LoadDoc()
                 Dim test = FindTest(doc, id)

@@ -29,7 +29,7 @@ Partial Public Class FrmMain
     Friend WithEvents textBoxPanCardNumber As System.Windows.Forms.TextBox
     Friend WithEvents chkAllowCardInsideBefore As System.Windows.Forms.CheckBox
     Friend WithEvents chkAllowCardInsideAfter As System.Windows.Forms.CheckBox
-    Friend WithEvents PaneltWebBrowser1 As System.Windows.Forms.Panel
+    Friend WithEvents PanelWebBrowser1 As System.Windows.Forms.Panel
     Friend WithEvents WebBrowser1 As System.Windows.Forms.WebBrowser
     Friend WithEvents CheckBoxRequestAsciiMode As System.Windows.Forms.CheckBox
     Friend WithEvents panelConnectedError As System.Windows.Forms.Panel
@@ -255,7 +255,7 @@ Partial Public Class FrmMain
 #End Region
 
 
-#Region "Histoty"
+#Region "History"
 
     Private Sub LastTransactionToolStripMenuItem_Click(sender As Object, e As EventArgs) Handles LastTransactionToolStripMenuItem.Click
         Dim lastTras As New LastTransaction(LastTransString)
@@ -270,7 +270,7 @@ Partial Public Class FrmMain
             res = errorMessage.Replace("(Error code ", vbTab)
             Dim resSeparated As String() = res.Split(CChar(vbTab))
             If resSeparated.Length = 2 Then
-                res = DictionaryHelp.Get1("ResultCode" & resSeparated(1).Replace(")", ""), "")
+                res = DictionaryHelp.GetText("ResultCode" & resSeparated(1).Replace(")", ""), "")
                 If res = "" Then
                     res = errorMessage
                 End If
@@ -353,7 +353,7 @@ Partial Public Class FrmMain
 
             CheckBoxRequestAsciiMode.Checked = True
 
-            PaneltWebBrowser1.Visible = False
+            PanelWebBrowser1.Visible = False
         Finally
             btnBuildXmlOnly.Text = buttonGo1Text
             BuildXmlButton = False
@@ -383,7 +383,7 @@ Partial Public Class FrmMain
             ClearOutputFields()
             InitCommand(_functionInput)
 
-            Dim exit1 As Int32 = FunctionInput.Command.ExecuteXml(txtRequestXML.Text.Trim())
+            Dim result As Int32 = FunctionInput.Command.ExecuteXml(txtRequestXML.Text.Trim())
 
             SetButtonGo1(True)
 
@@ -395,8 +395,8 @@ Partial Public Class FrmMain
             ButtonRunXml.BackColor = ButtonGo1.BackColor
             ButtonRunXml.Refresh()
 
-            If exit1 <> 0 Then
-                ErrorHandler.HandleError(exit1)
+            If result <> 0 Then
+                ErrorHandler.HandleError(result)
             End If
 
             PrepareWebBrowser(True)

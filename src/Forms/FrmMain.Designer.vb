@@ -92,12 +92,12 @@ Partial Class FrmMain
         Me.lblRequestXML = New Label()
         Me.CheckBoxRequestAsciiMode = New CheckBox()
         Me.ButtonRunXml = New Button()
-        Me.PaneltWebBrowser1 = New Panel()
+        Me.PanelWebBrowser1 = New Panel()
         Me.WebBrowser1 = New WebBrowser()
         Me.txtRequestXML = New TextBox()
         Me.lblResponseXML = New Label()
         Me.buttonClearResponseXml = New Button()
-        Me.PaneltWebBrowser2 = New Panel()
+        Me.PanelWebBrowser2 = New Panel()
         Me.WebBrowser2 = New WebBrowser()
         Me.txtResponse = New TextBox()
         Me.lblSimpleAmount = New Label()
@@ -244,7 +244,7 @@ Partial Class FrmMain
         Me.textBoxSaveRequestToTests = New TextBox()
         Me.buttonSaveRequestToTests = New Button()
         Me.ButtonGo9 = New Button()
-        Me.btbDelete = New Button()
+        Me.btnDelete = New Button()
         Me.btnQaEdit = New Button()
         Me.ButtonEditRequest = New Button()
         Me.lblQaError = New Label()
@@ -312,8 +312,8 @@ Partial Class FrmMain
             Me.lblMti, Me.comboBox_Mti_Language, Me.lblPanEntryMode, Me.comboBox_PanEntryMode_EntryMode,
             Me.lblPan, Me.textBoxPanCardNumber, Me.CheckBoxGetToken, Me.chkAllowCardInsideBefore,
             Me.chkAllowCardInsideAfter, Me.chkSkipDoubleTranCheck, Me.grpConnection, Me.lblRequestXML,
-            Me.CheckBoxRequestAsciiMode, Me.ButtonRunXml, Me.PaneltWebBrowser1, Me.txtRequestXML,
-            Me.lblResponseXML, Me.buttonClearResponseXml, Me.PaneltWebBrowser2, Me.txtResponse})
+            Me.CheckBoxRequestAsciiMode, Me.ButtonRunXml, Me.PanelWebBrowser1, Me.txtRequestXML,
+            Me.lblResponseXML, Me.buttonClearResponseXml, Me.PanelWebBrowser2, Me.txtResponse})
         Me.TabMain.Text = "Main"
         Me.TabMain.Tag = "Main"
         Me.TabSimple.Controls.AddRange(New Control() {Me.lblSimpleAmount, Me.txtSimpleAmount, Me.ButtonGo8, Me.lblSimpleTranType,
@@ -356,7 +356,7 @@ Partial Class FrmMain
         Me.TabTransactions.Text = "Transactions"
         Me.TabTransactions.Tag = "Transactions"
         Me.TabQaTests.Controls.AddRange(New Control() {Me.lsvTest, Me.lblTestName, Me.textBoxSaveRequestToTests, Me.buttonSaveRequestToTests,
-            Me.ButtonGo9, Me.btbDelete, Me.btnQaEdit, Me.ButtonEditRequest,
+            Me.ButtonGo9, Me.btnDelete, Me.btnQaEdit, Me.ButtonEditRequest,
             Me.lblQaError, Me.txtQARequest, Me.WebBrowser3, Me.txtQAResponse,
             Me.WebBrowser4})
         Me.TabQaTests.Text = "QA Tests"
@@ -558,9 +558,9 @@ Partial Class FrmMain
         Me.ButtonRunXml.Location = New Point(700, 67)
         Me.ButtonRunXml.Size = New Size(90, 23)
         Me.ButtonRunXml.Text = "Run XML"
-        Me.PaneltWebBrowser1.Controls.AddRange(New Control() {Me.WebBrowser1})
-        Me.PaneltWebBrowser1.Location = New Point(500, 94)
-        Me.PaneltWebBrowser1.Size = New Size(480, 230)
+        Me.PanelWebBrowser1.Controls.AddRange(New Control() {Me.WebBrowser1})
+        Me.PanelWebBrowser1.Location = New Point(500, 94)
+        Me.PanelWebBrowser1.Size = New Size(480, 230)
         Me.WebBrowser1.Dock = DockStyle.Fill
         Me.txtRequestXML.Location = New Point(500, 94)
         Me.txtRequestXML.Size = New Size(480, 230)
@@ -572,9 +572,9 @@ Partial Class FrmMain
         Me.buttonClearResponseXml.Location = New Point(700, 329)
         Me.buttonClearResponseXml.Size = New Size(90, 23)
         Me.buttonClearResponseXml.Text = "Clear"
-        Me.PaneltWebBrowser2.Controls.AddRange(New Control() {Me.WebBrowser2})
-        Me.PaneltWebBrowser2.Location = New Point(500, 356)
-        Me.PaneltWebBrowser2.Size = New Size(480, 230)
+        Me.PanelWebBrowser2.Controls.AddRange(New Control() {Me.WebBrowser2})
+        Me.PanelWebBrowser2.Location = New Point(500, 356)
+        Me.PanelWebBrowser2.Size = New Size(480, 230)
         Me.WebBrowser2.Dock = DockStyle.Fill
         Me.txtResponse.Location = New Point(500, 356)
         Me.txtResponse.Size = New Size(480, 230)
@@ -998,9 +998,9 @@ Partial Class FrmMain
         Me.ButtonGo9.Location = New Point(8, 345)
         Me.ButtonGo9.Size = New Size(90, 28)
         Me.ButtonGo9.Text = "Run"
-        Me.btbDelete.Location = New Point(105, 345)
-        Me.btbDelete.Size = New Size(90, 28)
-        Me.btbDelete.Text = "Delete"
+        Me.btnDelete.Location = New Point(105, 345)
+        Me.btnDelete.Size = New Size(90, 28)
+        Me.btnDelete.Text = "Delete"
         Me.btnQaEdit.Location = New Point(202, 345)
         Me.btnQaEdit.Size = New Size(90, 28)
         Me.btnQaEdit.Text = "Rename"
@@ -1141,7 +1141,7 @@ Partial Class FrmMain
     Friend WithEvents lblRequestXML As Label
     Friend WithEvents lblResponseXML As Label
     Friend WithEvents buttonClearResponseXml As Button
-    Friend WithEvents PaneltWebBrowser2 As Panel
+    Friend WithEvents PanelWebBrowser2 As Panel
     Friend WithEvents WebBrowser2 As WebBrowser
     Friend WithEvents lblSimpleAmount As Label
     Friend WithEvents txtSimpleAmount As TextBox
@@ -1256,7 +1256,7 @@ Partial Class FrmMain
     Friend WithEvents textBoxSaveRequestToTests As TextBox
     Friend WithEvents buttonSaveRequestToTests As Button
     Friend WithEvents ButtonGo9 As Button
-    Friend WithEvents btbDelete As Button
+    Friend WithEvents btnDelete As Button
     Friend WithEvents btnQaEdit As Button
     Friend WithEvents ButtonEditRequest As Button
     Friend WithEvents lblQaError As Label

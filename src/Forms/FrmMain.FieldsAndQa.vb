@@ -421,7 +421,7 @@ Partial Public Class FrmMain
         End If
     End Sub
 
-    Private Sub btbDelete_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btbDelete.Click
+    Private Sub btnDelete_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnDelete.Click
         DeleteQa()
         LoadTest()
     End Sub

@@ -93,8 +93,8 @@ Partial Public Class FrmMain
                 MyTabControl.Refresh()
             End If
             LabelFinalNumberOfPoints.Visible = False
-            PaneltWebBrowser1.Visible = False
-            PaneltWebBrowser2.Visible = False
+            PanelWebBrowser1.Visible = False
+            PanelWebBrowser2.Visible = False
             SetButtonGo1(False)
             Go()
             SetButtonGo1(True)
@@ -293,8 +293,8 @@ Partial Public Class FrmMain
         ' ASCII mode is reset on every call and can be changed only while the results are shown.
         CheckBoxRequestAsciiMode.Checked = False
         CheckBoxRequestAsciiMode.Enabled = view
-        PaneltWebBrowser1.Visible = view
-        PaneltWebBrowser2.Visible = view AndAlso ResponseReady()
+        PanelWebBrowser1.Visible = view
+        PanelWebBrowser2.Visible = view AndAlso ResponseReady()
         Return True
     End Function
 
@@ -457,7 +457,7 @@ Partial Public Class FrmMain
             pFunctionInput.Asmachta = txtAsmachta.Text.Trim()
             pFunctionInput.ShvaTime = txtShvaTime.Text.Trim()
 
-            pFunctionInput.ShvaTimerTyper = CType(cboShvaTimerType.SelectedItem, CEnums.ShvaTimerType)
+            pFunctionInput.ShvaTimerType = CType(cboShvaTimerType.SelectedItem, CEnums.ShvaTimerType)
 
             Dim transactionType = DirectCast(listBox_TransactionType_Action.SelectedItem, cTransactionType)
 

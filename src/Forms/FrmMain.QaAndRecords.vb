@@ -13,10 +13,10 @@ Partial Public Class FrmMain
         If (lsvTest.SelectedRows.Count > 0) Then
 
             For Each row As DataGridViewRow In lsvTest.SelectedRows
-                Dim str As Object = _pQaFile.DeleteRequestXML(row.Cells.Item(0).Value.ToString)
+                Dim result As Integer = _pQaFile.DeleteRequestXML(row.Cells.Item(0).Value.ToString)
                 ' A return value of 0 is treated as success; any other value is reported as not
                 ' deleted.
-                If str = 0 Then
+                If result = 0 Then
                     ShowErrorHandler("Test " + row.Cells.Item(0).Value.ToString + " deleted")
                     txtQARequest.Text = String.Empty
                     txtRequestXML.Text = String.Empty
@@ -78,7 +78,7 @@ Partial Public Class FrmMain
         End If
     End Sub
 
-    Private Sub lsvTest_SelectedIndexChanged(sender As Object, e As EventArgs) Handles lsvTest.SelectionChanged
+    Private Sub lsvTest_SelectionChanged(sender As Object, e As EventArgs) Handles lsvTest.SelectionChanged
         If lsvTest.SelectedRows.Count > 0 Then
             txtResponse.Text = String.Empty
             txtQAResponse.Text = String.Empty
@@ -100,7 +100,7 @@ Partial Public Class FrmMain
                         If (MyTabControl.SelectedIndex > 0) Then
                             txtRequestXML.Text = request
                             WebBrowser1.Url = PrepareWebBrowserFile(_filenameRequestXml, txtRequestXML.Text)
-                            PaneltWebBrowser1.Visible = Not CheckBoxRequestAsciiMode.Checked
+                            PanelWebBrowser1.Visible = Not CheckBoxRequestAsciiMode.Checked
                         End If
 
                     End If
@@ -111,7 +111,7 @@ Partial Public Class FrmMain
             ButtonGo9.Enabled = False
         End If
         ' Delete, rename and edit follow the same rule as Go: they need at least one selected row.
-        btbDelete.Enabled = ButtonGo9.Enabled
+        btnDelete.Enabled = ButtonGo9.Enabled
         btnQaEdit.Enabled = ButtonGo9.Enabled
         ButtonEditRequest.Enabled = ButtonGo9.Enabled
     End Sub
@@ -139,7 +139,7 @@ Partial Public Class FrmMain
 
                     Dim dgvCell As DataGridViewCell = lsvTest.Rows(lsvTest.CurrentRow.Index).Cells(lsvTest.CurrentCell.ColumnIndex)
                     lsvTest.CurrentCell = dgvCell
-                    Classes.Globals.Opener.StatusRename = _pQaFile.RenameRequestXMLDecsription(lsvTest.Rows(lsvTest.CurrentRow.Index).Cells(0).Value.ToString, dgvCell.Value.ToString())
+                    Classes.Globals.Opener.StatusRename = _pQaFile.RenameRequestXMLDescription(lsvTest.Rows(lsvTest.CurrentRow.Index).Cells(0).Value.ToString, dgvCell.Value.ToString())
 
                     ' The test list is reloaded before the result is shown, so the grid reflects
                     ' the stored descriptions.
@@ -182,7 +182,7 @@ Partial Public Class FrmMain
 
             Dim dgvCell As DataGridViewCell = lsvTest.Rows(lsvTest.CurrentRow.Index).Cells(lsvTest.CurrentCell.ColumnIndex)
             lsvTest.CurrentCell = dgvCell
-            Classes.Globals.Opener.StatusRename = _pQaFile.RenameRequestXMLDecsription(lsvTest.Rows(lsvTest.CurrentRow.Index).Cells(0).Value.ToString, dgvCell.Value.ToString())
+            Classes.Globals.Opener.StatusRename = _pQaFile.RenameRequestXMLDescription(lsvTest.Rows(lsvTest.CurrentRow.Index).Cells(0).Value.ToString, dgvCell.Value.ToString())
             Classes.Globals.Opener.LoadTest()
             If Classes.Globals.Opener.StatusRename = 0 Then
                 Classes.Globals.Opener.lblErrorHandler.Text = "Rename Succeded"
@@ -270,7 +270,7 @@ Partial Public Class FrmMain
     End Sub
 
     Private Sub CheckBoxRequestAsciiMode_CheckedChanged(sender As Object, e As EventArgs) Handles CheckBoxRequestAsciiMode.CheckedChanged
-        PaneltWebBrowser1.Visible = Not CheckBoxRequestAsciiMode.Checked
+        PanelWebBrowser1.Visible = Not CheckBoxRequestAsciiMode.Checked
     End Sub
 
     Private Sub txtQARequest_TextChanged(sender As Object, e As EventArgs) Handles txtQARequest.TextChanged
@@ -322,7 +322,7 @@ Partial Public Class FrmMain
         Return box.Text.IndexOf("</EMV_Output>", StringComparison.Ordinal) > 0 Or box.Text.IndexOf("</Response>", StringComparison.Ordinal) > 0
     End Function
 
-    Private Sub txtRecordsPerReques_Leave(sender As Object, e As EventArgs) Handles txtRecordsPerRequest.Leave
+    Private Sub txtRecordsPerRequest_Leave(sender As Object, e As EventArgs) Handles txtRecordsPerRequest.Leave
 
         Dim data As String = txtRecordsPerRequest.Text.Trim
         ' Both checks use the value read before either assignment, which keeps the count between 1

@@ -18,7 +18,7 @@ Namespace Forms
     Partial Public Class FrmMain
         Inherits System.Windows.Forms.Form
 
-#Region "Varibales"
+#Region "Variables"
 
 
 #Region "Public variables"
@@ -178,7 +178,7 @@ Namespace Forms
             Return 0
         End Function
 
-        Private Function PopulateTransactionCodesListbox() As Integer
+        Private Function PopulatePanEntryModeCombobox() As Integer
             comboBox_PanEntryMode_EntryMode.Items.Clear()
 
             ' The BindingSource over the dictionary yields KeyValuePair items, so "Value" is the
@@ -198,7 +198,7 @@ Namespace Forms
             Return 0
         End Function
 
-        Private Function RetrieveFileListbox() As Integer
+        Private Function PopulateRetrieveFileCombobox() As Integer
             comboBox_RetrieveFileName_ServiceId.Items.Clear()
 
             comboBox_RetrieveFileName_ServiceId.DisplayMember = "Value"

@@ -205,7 +205,7 @@ Partial Public Class FrmMain
     ''' Getting the configuration without a terminal id excludes setting it: the set box is
     ''' unchecked and disabled while this one is checked.
     ''' </summary>
-    Private Sub CheckBoxGetPinPadConfigurationWithoutTerminalId_CheckedChanged(ByVal sender As Object, _
+    Private Sub CheckBoxGetPinPadConfigurationWithoutTerminalId2_CheckedChanged(ByVal sender As Object, _
 ByVal e As EventArgs) Handles CheckBoxGetPinPadConfigurationWithoutTerminalId2.CheckedChanged
         Me.CheckBoxSetPinPadConfiguration2.Enabled = Not Me.CheckBoxGetPinPadConfigurationWithoutTerminalId2.Checked
         If Me.CheckBoxGetPinPadConfigurationWithoutTerminalId2.Checked Then
@@ -215,7 +215,7 @@ ByVal e As EventArgs) Handles CheckBoxGetPinPadConfigurationWithoutTerminalId2.C
     ''' <summary>
     ''' Same rule for the first set of controls.
     ''' </summary>
-    Private Sub CheckBoxGetPinPadConfigurationWithoutTerminalId0_CheckedChanged(ByVal sender As Object, _
+    Private Sub CheckBoxGetPinPadConfigurationWithoutTerminalId1_CheckedChanged(ByVal sender As Object, _
 ByVal e As EventArgs) Handles CheckBoxGetPinPadConfigurationWithoutTerminalId1.CheckedChanged
         Me.CheckBoxSetPinPadConfiguration1.Enabled = Not Me.CheckBoxGetPinPadConfigurationWithoutTerminalId1.Checked
         If Me.CheckBoxGetPinPadConfigurationWithoutTerminalId1.Checked Then

@@ -27,7 +27,7 @@ Public Class FrmRename
 
     Private Sub btnRename_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnRename.Click
         ' A status of 0 means the rename worked; any other value is reported as failure.
-        Globals.Opener.StatusRename = _pQaFile.RenameRequestXMLDecsription(Id, txtRename.Text)
+        Globals.Opener.StatusRename = _pQaFile.RenameRequestXMLDescription(Id, txtRename.Text)
         ' The test list is reloaded whether or not the rename worked, before the result text is
         ' set.
         Globals.Opener.LoadTest()

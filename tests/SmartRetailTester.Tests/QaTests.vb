@@ -174,7 +174,7 @@ Public Class QaTests
         WithTests({"one", "two"},
             Sub()
                 SelectRows(1)
-                Main.btbDelete.PerformClick()
+                Main.btnDelete.PerformClick()
                 Assert.Equal("Test 000002 deleted", Main.lblErrorHandler.Text)
                 Assert.Equal({"000001"}, FileTests().Keys)
                 Assert.Equal({"000001"}, GridTests().Keys)
@@ -185,7 +185,7 @@ Public Class QaTests
                 doc.Root.Elements("Test").Remove()
                 doc.Save(QaPath)
                 SelectRows(0)
-                Main.btbDelete.PerformClick()
+                Main.btnDelete.PerformClick()
                 Assert.Equal("Test 000001 not deleted", Main.lblErrorHandler.Text)
                 Assert.Empty(GridTests())
             End Sub)

@@ -96,7 +96,7 @@ Namespace Classes.Commands
                 _input.TerminalId = UtilsLib.UtilsL.ConfigIniValue(UtilsLib.UtilsL.ConfigIniType.TerminalId, "")
                 If Globals.Opener.CheckBoxSetPinPadConfiguration1.Checked Then
                     _input.ShvaTime = _pFunctionInput.ShvaTime
-                    _input.ShvaTimerType = _pFunctionInput.ShvaTimerTyper
+                    _input.ShvaTimerType = _pFunctionInput.ShvaTimerType
                     ' Boolean settings travel as "1" or "0". EnableIdleSwipe is taken from
                     ' BlockIdleSwipe as it stands.
                     _input.EnableIdleSwipe = IIf(_pFunctionInput.BlockIdleSwipe, "1", "0")
