@@ -120,15 +120,15 @@ Partial Public Class FrmMain
             ' or the conversion throws.
             Dim parentName As String = inTreeNode.Parent.Text
             If parentName = "Command" Then
-                inTreeNode.Text = inXmlNode.OuterXml.Trim() + " - " + GetDescription(DirectCast(CType(inXmlNode.OuterXml.Trim(), Functions), [Enum]))
+                inTreeNode.Text = inXmlNode.OuterXml.Trim() + " - " + GetDescription(CType(inXmlNode.OuterXml.Trim(), Functions))
             ElseIf parentName = "ResultCode" OrElse parentName = "Status" OrElse parentName = "AshStatus" Then
                 inTreeNode.Text = inXmlNode.OuterXml.Trim() + " - " + ErrorHandler.GetResultDescription(CInt(inXmlNode.OuterXml.Trim()))
             ElseIf parentName = "Currency" Then
-                inTreeNode.Text = inXmlNode.OuterXml.Trim() + " - " + GetDescription(DirectCast(CType(inXmlNode.OuterXml.Trim(), EnuCurrencyCode), [Enum]))
+                inTreeNode.Text = inXmlNode.OuterXml.Trim() + " - " + GetDescription(CType(inXmlNode.OuterXml.Trim(), EnuCurrencyCode))
             ElseIf parentName = "Mti" Then
-                inTreeNode.Text = inXmlNode.OuterXml.Trim() + " - " + GetDescription(DirectCast(CType(inXmlNode.OuterXml.Trim(), Mti), [Enum]))
+                inTreeNode.Text = inXmlNode.OuterXml.Trim() + " - " + GetDescription(CType(inXmlNode.OuterXml.Trim(), Mti))
             ElseIf parentName = "PanEntryModeEntryMode" Then
-                inTreeNode.Text = inXmlNode.OuterXml.Trim() + " - " + DirectCast(CType(inXmlNode.OuterXml.Trim(), Enu_PanEntryMode_EntryMode), [Enum]).ToString()
+                inTreeNode.Text = inXmlNode.OuterXml.Trim() + " - " + CType(inXmlNode.OuterXml.Trim(), Enu_PanEntryMode_EntryMode).ToString()
             Else
                 inTreeNode.Text = inXmlNode.OuterXml.Trim()
             End If
@@ -328,7 +328,7 @@ Partial Public Class FrmMain
             Dim selectedFunction As Object = cboFunctions.SelectedItem
             SetButtonGo1(False)
 
-            _functionInput.ApiFunctionCode = DirectCast(CType(selectedFunction, Functions), Functions)
+            _functionInput.ApiFunctionCode = CType(selectedFunction, Functions)
 
             Dim valCollectStatus As Integer = CollectFunctionInput(_functionInput)
 

@@ -112,7 +112,7 @@ Partial Public Class FrmMain
     End Sub
 
     Protected Sub ShowProgress(ByVal totalMessages As Integer, ByVal messagesSoFar As Integer, ByVal done As Boolean)
-        textBoxSaveRequestToTests.Text = String.Format((messagesSoFar.ToString))
+        textBoxSaveRequestToTests.Text = messagesSoFar.ToString()
     End Sub
 
     Public Function Go(Optional eApiFunctionCode As Classes.CEnums.Functions = Classes.CEnums.Functions.None) As Integer
@@ -223,16 +223,16 @@ Partial Public Class FrmMain
         End Try
     End Function
 
-    Private Function Command13Response()
+    Private Sub Command13Response()
         ' A command 13 response is written to the pinpad configuration file. The checkboxes below
         ' are reloaded from that file whenever it exists, whatever command was run.
         Select Case UtilsL.NumberString(UtilsL.GetStringBetweenTwoStrings(txtResponse.Text, "<Command>", "</"))
 
             Case 13
 
-                File.WriteAllText(CType(_pinpadConfiguration, String), txtResponse.Text)
+                File.WriteAllText(_pinpadConfiguration, txtResponse.Text)
 
-                Using objWriter As System.IO.StreamWriter = IO.File.CreateText(CType(_pinpadConfiguration, String))
+                Using objWriter As System.IO.StreamWriter = IO.File.CreateText(_pinpadConfiguration)
                     objWriter.WriteLine(txtResponse.Text)
                 End Using
         End Select
@@ -269,15 +269,14 @@ Partial Public Class FrmMain
 
             ' Because the monitor forces transaction steps on, this condition is true only when
             ' the monitor is unchecked. In that case an address containing "24321" is dropped.
-            Dim IP_TranstepsNot24231 = If(TranStepsAddress.Contains("24321") AndAlso ((CheckBoxMonitor.Checked = False) Or (chkEnableTranSteps.Checked = False)), 1, 0)
-            If IP_TranstepsNot24231 Then
+            If TranStepsAddress.Contains("24321") AndAlso ((CheckBoxMonitor.Checked = False) Or (chkEnableTranSteps.Checked = False)) Then
                 TranStepsAddress = ""
             End If
 
             txtTranStepsAddress.Text = TranStepsAddress
 
         End If
-    End Function
+    End Sub
 
     Private Function PrepareWebBrowser(view As Boolean)
 
@@ -361,11 +360,7 @@ Partial Public Class FrmMain
         If String.IsNullOrEmpty(inputStr) Then
             Return 0
         Else
-            Try
-                Return Convert.ToInt32(inputStr)
-            Catch ex As Exception
-                Throw
-            End Try
+            Return Convert.ToInt32(inputStr)
         End If
     End Function
 

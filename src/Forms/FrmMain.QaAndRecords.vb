@@ -236,9 +236,8 @@ Partial Public Class FrmMain
 
 #Region "Request"
     Private Sub textBoxSaveRequestToTests_TextChanged(sender As Object, e As EventArgs) Handles textBoxSaveRequestToTests.TextChanged
-        ' The 0 or 1 from If is converted to False or True: saving needs both a name and request
-        ' XML.
-        buttonSaveRequestToTests.Enabled = If((textBoxSaveRequestToTests.Text.Trim() = "" OrElse txtRequestXML.Text.Trim = ""), 0, 1)
+        ' Saving needs both a name and request XML.
+        buttonSaveRequestToTests.Enabled = Not (textBoxSaveRequestToTests.Text.Trim() = "" OrElse txtRequestXML.Text.Trim = "")
     End Sub
 
 #End Region

@@ -129,13 +129,13 @@ Namespace Forms
             listBox_TransactionType_Action.Items.Clear()
             lstSimpleTranType.Items.Clear()
             Try
-                Dim idx As Integer = lstSimpleTranType.Items.Add(New cTransactionType(CEnums.TransactionTypes.Debit, "Debit  : 01"))
+                lstSimpleTranType.Items.Add(New cTransactionType(CEnums.TransactionTypes.Debit, "Debit  : 01"))
                 lstSimpleTranType.Items.Add(New cTransactionType(CEnums.TransactionTypes.Credit, "Credit : 53"))
                 ' Call this only once, because each call attaches one more handler and the event
                 ' then fires it repeatedly.
                 AddHandler lstSimpleTranType.SelectedIndexChanged, AddressOf lstSimpleTranType_SelectedIndexChanged
 
-                idx = listBox_TransactionType_Action.Items.Add(New cTransactionType(CEnums.TransactionTypes.Debit, "Debit      : 01"))
+                listBox_TransactionType_Action.Items.Add(New cTransactionType(CEnums.TransactionTypes.Debit, "Debit      : 01"))
                 listBox_TransactionType_Action.Items.Add(New cTransactionType(CEnums.TransactionTypes.Discharge, "Discharge  : 02"))
                 listBox_TransactionType_Action.Items.Add(New cTransactionType(CEnums.TransactionTypes.ForcedDebit, "ForcedDebit: 03"))
                 listBox_TransactionType_Action.Items.Add(New cTransactionType(CEnums.TransactionTypes.Cashback, "Cashback   : 06"))
@@ -572,7 +572,7 @@ Namespace Forms
             For Each objItem As Object In MyTabControl.TabPages
                 ' A page is removed when its Tag is empty or Nothing, so only pages with a
                 ' non-empty Tag stay.
-                Dim bRemove As Object = Not (Not (objItem.Tag = String.Empty) AndAlso Not (objItem.Tag = Nothing))
+                Dim bRemove As Boolean = objItem.Tag = String.Empty OrElse objItem.Tag = Nothing
                 ' The Log page is also removed unless DebugMode is exactly "1", which is the same
                 ' rule AddToLog uses.
                 If objItem.Text = "Log" AndAlso ConfigIniValue(ConfigIniType.DebugMode) <> "1" Then

@@ -431,18 +431,18 @@ Partial Public Class FrmMain
     End Sub
 
     ''' <summary>
-    ''' Every populate result is overwritten, so this always returns 0.
+    ''' The populate results are not checked, so this always returns 0.
     ''' </summary>
     Private Function PopulateControls() As Integer
-        Dim functionResult As Integer = PopulateCreditTermsListbox()
-        functionResult = PopulateCurrencyCodesListbox()
-        functionResult = PopulateFunctionsCombobox()
-        functionResult = PopulatePanEntryModeCombobox()
-        functionResult = PopulateRetrieveFileCombobox()
-        functionResult = PopulateTransactionTypesListbox()
-        functionResult = PopulateJCodesListbox()
-        functionResult = PopulateDeviceTypeCombobox()
-        functionResult = PopulateSerialPortSpeedCombobox()
+        PopulateCreditTermsListbox()
+        PopulateCurrencyCodesListbox()
+        PopulateFunctionsCombobox()
+        PopulatePanEntryModeCombobox()
+        PopulateRetrieveFileCombobox()
+        PopulateTransactionTypesListbox()
+        PopulateJCodesListbox()
+        PopulateDeviceTypeCombobox()
+        PopulateSerialPortSpeedCombobox()
         PopulateMti()
         PopulateIndexPayment()
         PopulateShvaTimerType()

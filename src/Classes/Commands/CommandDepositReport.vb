@@ -85,7 +85,6 @@ Namespace Classes.Commands
 
         Public Overrides Function ParseResponseXml() As Integer
             Opener.AddToLog($"XML Response is {ResponseXML}", True)
-            Dim result As String = ""
             Try
                 ' Malformed XML or a non-numeric ResultCode throws here and comes back as
                 ' CoreParseError. ResultCode may already be set when a later step fails.
@@ -104,8 +103,7 @@ Namespace Classes.Commands
                     ' Each Line element becomes one output line after HebrewReverse, in document
                     ' order. AppendLine leaves a trailing line break after the last one.
                     For line As Integer = 0 To deparr.Count() - 1
-                        result = HebrewReverse(CType(deparr.ElementAtOrDefault(line).Value, String))
-                        depositReportsb.AppendLine(result)
+                        depositReportsb.AppendLine(HebrewReverse(deparr.ElementAtOrDefault(line).Value))
                     Next
 
                     DepositReport = depositReportsb.ToString()

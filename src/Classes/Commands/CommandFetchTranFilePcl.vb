@@ -144,15 +144,9 @@ Namespace Classes.Commands
             _input.CurrentRecord = currRecord
             Dim rc = _deal.PerformingTransactionObj(_input, _output)
             Opener.txtResponse.Text = _output.Xml
-            Dim amount As Integer
             ' Records are listed only when ResultCode is exactly the string "0" and Record is
             ' present. Any other code leaves the list empty.
             If (_output.Response.ResultCode = "0" AndAlso _output.Response.Record IsNot Nothing) Then
-                amount = 1
-            Else
-                amount = 0
-            End If
-            If amount <> 0 Then
                 For Each record As String In _output.Response.Record
                     Opener.AddToListTranBox(record)
                 Next

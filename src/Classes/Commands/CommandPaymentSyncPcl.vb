@@ -133,7 +133,7 @@ Namespace Classes.Commands
                 ' Disposing the writer flushes its buffered output into str, so RequestXML is read
                 ' only after the Finally block.
                 If Not w Is Nothing Then
-                    CType(w, IDisposable).Dispose()
+                    w.Dispose()
                 End If
             End Try
 
@@ -204,7 +204,7 @@ Namespace Classes.Commands
                     Dim receiptBuilder = New StringBuilder()
                     Dim lines As IEnumerable(Of XElement) = element.Elements("Line")
                     For i As Integer = 0 To lines.Count() - 1
-                        receiptBuilder.AppendLine(GlobalFunction.HebrewReverse((lines(i).Value.ToString())))
+                        receiptBuilder.AppendLine(GlobalFunction.HebrewReverse(lines(i).Value))
                     Next
                     CustomerReceipt = receiptBuilder.ToString()
                     Globals.Opener.txtCustomerReceipt.Text = CustomerReceipt
@@ -216,7 +216,7 @@ Namespace Classes.Commands
 
                     Dim lines As IEnumerable(Of XElement) = element.Elements("Line")
                     For i As Integer = 0 To lines.Count() - 1
-                        receiptBuilder.AppendLine(GlobalFunction.HebrewReverse((lines(i).Value.ToString())))
+                        receiptBuilder.AppendLine(GlobalFunction.HebrewReverse(lines(i).Value))
                     Next
                     MerchantReceipt = receiptBuilder.ToString()
                     Globals.Opener.txtMerchantReceipt.Text = MerchantReceipt

@@ -131,7 +131,7 @@ Namespace Classes.Commands
                                 ' Convert the bytes to string.
                                 Dim decodedString = Text.Encoding.Unicode.GetString(data)
 
-                                Globals.Opener.AddToLog(String.Format("Record After processing - {0}", decodedString.Substring(0, decodedString.Length)), True)
+                                Globals.Opener.AddToLog(String.Format("Record After processing - {0}", decodedString), True)
 
                             End If
                         End If
@@ -140,7 +140,7 @@ Namespace Classes.Commands
                     If doc.Element("Base64")?.Value = "No" Then
                         element = doc.Element("BlockData")
                         If Not element Is Nothing Then
-                            Globals.Opener.AddToLog(String.Format("Record before processing-{0}; Record after processing-{1}", element.Value, element.Value.Substring(0, element.Value.Length)), True)
+                            Globals.Opener.AddToLog(String.Format("Record before processing-{0}; Record after processing-{1}", element.Value, element.Value), True)
                         End If
                     End If
                 End If
