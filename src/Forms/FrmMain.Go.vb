@@ -228,7 +228,7 @@ Partial Public Class FrmMain
         ' are reloaded from that file whenever it exists, whatever command was run.
         Select Case UtilsL.NumberString(UtilsL.GetStringBetweenTwoStrings(txtResponse.Text, "<Command>", "</"))
 
-            Case 13
+            Case CEnums.Functions.PinPadConfiguration
 
                 File.WriteAllText(_pinpadConfiguration, txtResponse.Text)
 

@@ -513,7 +513,7 @@ Partial Public Class FrmMain
             If _parsing <> "" Then
                 ' CRLF is first reduced to LF so that mixed line endings split into one list item
                 ' per line.
-                Dim arrLines As String() = _parsing.Replace(vbCrLf, vbLf).Split(ChrW(10))
+                Dim arrLines As String() = _parsing.Replace(vbCrLf, vbLf).Split(ControlChars.Lf)
                 For Each line In arrLines
                     listBoxInterpretation.Items.Add(line)
                 Next

@@ -470,7 +470,7 @@ Namespace Forms
 
                 ' Only timestamped lines are split, and only on carriage return. Untimestamped
                 ' text goes in as a single item.
-                sArrLogLines = sLog.Split(ChrW(13))
+                sArrLogLines = sLog.Split(ControlChars.Cr)
                 For iLoopIndex = 0 To sArrLogLines.Count - 1
                     lstLog.Items.Add(sArrLogLines(iLoopIndex))
                 Next

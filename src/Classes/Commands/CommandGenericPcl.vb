@@ -92,7 +92,7 @@ Namespace Classes.Commands
             Catch ex As Exception
                 Globals.Opener.AddToLog(ex.Message, True)
                 ' Any exception during the send is logged and reported as 20023.
-                err = 20023
+                err = ErrorCode.CoreGeneralError
             End Try
 
             If err <> 0 Then
@@ -130,7 +130,7 @@ Namespace Classes.Commands
                 err = _deal.PerformingTransactionXml(xml, result)
             Catch ex As Exception
                 Globals.Opener.AddToLog(ex.Message, True)
-                err = 20023
+                err = ErrorCode.CoreGeneralError
             End Try
             If err <> 0 Then Return err
 

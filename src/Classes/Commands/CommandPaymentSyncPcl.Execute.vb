@@ -52,7 +52,7 @@ Namespace Classes.Commands
                 err = deal.PerformingTransactionObj(_input, _output)
             Catch ex As Exception
                 Globals.Opener.AddToLog(ex.Message, True)
-                err = 20023
+                err = ErrorCode.CoreGeneralError
             End Try
             If err <> 0 Then Return err
 

@@ -153,7 +153,7 @@ Namespace Classes.Commands
                 err = _deal.PerformingTransactionXml(xml, result)
             Catch ex As Exception
                 Globals.Opener.AddToLog(ex.Message, True)
-                err = 20023
+                err = ErrorCode.CoreGeneralError
             End Try
             If err <> 0 Then Return err
 
@@ -227,7 +227,7 @@ Namespace Classes.Commands
             Catch ex As Exception
                 ' Malformed XML or a bad ResultCode returns 20022. Fields already assigned before
                 ' the failure keep their new values.
-                Return 20022
+                Return ErrorCode.CoreParseError
             End Try
         End Function
     End Class

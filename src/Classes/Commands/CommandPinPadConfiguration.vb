@@ -135,7 +135,7 @@ Namespace Classes.Commands
                 err = deal.PerformingTransactionObj(_input, _output)
             Catch ex As Exception
                 Globals.Opener.AddToLog(ex.Message, True)
-                err = 20023
+                err = ErrorCode.CoreGeneralError
             End Try
             ' The send result is shown even when it is a failure such as 20023, before returning.
             Globals.Opener.ResultCode = CStr(err)
@@ -161,7 +161,7 @@ Namespace Classes.Commands
                 err = _deal.PerformingTransactionXml(xml, result)
             Catch ex As Exception
                 Globals.Opener.AddToLog(ex.Message, True)
-                err = 20023
+                err = ErrorCode.CoreGeneralError
             End Try
 
             ' A send error is returned before trying to parse the result.

@@ -79,7 +79,7 @@ Namespace Classes.Commands
                 err = deal.PerformingTransactionObj(_input, _globalObj)
             Catch ex As Exception
                 Globals.Opener.AddToLog(ex.Message, True)
-                err = 20023
+                err = ErrorCode.CoreGeneralError
             End Try
 
             If err <> 0 Then
@@ -148,7 +148,7 @@ Namespace Classes.Commands
                 Return 0
 
             Catch ex As Exception
-                Return 20022
+                Return ErrorCode.CoreParseError
             End Try
         End Function
 
@@ -195,7 +195,7 @@ Namespace Classes.Commands
                 err = _deal.PerformingTransactionXml(xml, result)
             Catch ex As Exception
                 Globals.Opener.AddToLog(ex.Message, True)
-                err = 20023
+                err = ErrorCode.CoreGeneralError
             End Try
             If err <> 0 Then Return err
 

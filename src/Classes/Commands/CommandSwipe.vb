@@ -80,7 +80,7 @@ Namespace Classes.Commands
             Catch ex As Exception
                 Globals.Opener.AddToLog(ex.Message, True)
                 ' Any exception during the send is logged and becomes 20023.
-                err = 20023
+                err = ErrorCode.CoreGeneralError
             End Try
             If err <> 0 Then Return err
 
@@ -108,7 +108,7 @@ Namespace Classes.Commands
                 err = _deal.PerformingTransactionXml(xml, result)
             Catch ex As Exception
                 Globals.Opener.AddToLog(ex.Message, True)
-                err = 20023
+                err = ErrorCode.CoreGeneralError
             End Try
             If err <> 0 Then Return err
 

@@ -1,3 +1,5 @@
+Imports EvtetecPayment
+
 Namespace Classes.XML
     ''' <summary>
     ''' The base of the commands: the request and response XML and the fields read from them.
@@ -35,7 +37,7 @@ Namespace Classes.XML
                 End If
                 Return 0
             Catch ex As Exception
-                Return 20022
+                Return ErrorCode.CoreParseError
             End Try
         End Function
 
@@ -46,7 +48,7 @@ Namespace Classes.XML
             Try
                 Globals.Opener.Show_INT_OT(ResponseXML)
             Catch ex As Exception
-                Return 20022
+                Return ErrorCode.CoreParseError
             End Try
             Globals.Opener.txtResponse.Text = ResponseXML
             Return 0
