@@ -1,6 +1,6 @@
 Imports System.Drawing
 
-''' <summary>Issue 8: the Signature tab, the receipt printer and Hebrew receipts and reports.</summary>
+''' <summary>The Signature tab, the receipt printer and Hebrew receipts and reports.</summary>
 Public Class SignaturePrintTests
     Private Shared ReadOnly Dir As String = Path.Combine(Folder, "SignaturePrintTests")
 
