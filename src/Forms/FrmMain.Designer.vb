@@ -284,8 +284,6 @@ Partial Class FrmMain
         Me.MyToolTip = New ToolTip(Me.components)
         Me.MyOpenFileDialog = New OpenFileDialog()
         Me.SaveFileDialog1 = New SaveFileDialog()
-        'cboPorts and ComboBoxEnableSerialPorts are one combo
-        Me.cboPorts = Me.ComboBoxEnableSerialPorts
         CType(Me.picSignature2, System.ComponentModel.ISupportInitialize).BeginInit()
         CType(Me.DataGridView1, System.ComponentModel.ISupportInitialize).BeginInit()
         CType(Me.lsvTest, System.ComponentModel.ISupportInitialize).BeginInit()
@@ -1292,6 +1290,5 @@ Partial Class FrmMain
     Friend WithEvents RestoreToolStripMenuItem As ToolStripMenuItem
     Friend WithEvents NotifyIcon As System.Windows.Forms.NotifyIcon
     Friend WithEvents SaveFileDialog1 As SaveFileDialog
-    Friend WithEvents cboPorts As ComboBox
 End Class
 End Namespace

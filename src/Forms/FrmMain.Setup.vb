@@ -82,7 +82,7 @@ Namespace Forms
 
         Private Function PrepareAshraitPciDll() As Integer
             'Unselecting a serial port item throws a null reference execption beacuse of the serial port combobox changed event. note that this previously worked without delay or loading here to SelectedValue. we load into a cSerialPort variable and check if null or not in order to prevent ut.
-            Dim item As cSerialPort = DirectCast(cboPorts.SelectedItem, cSerialPort) ''change made on 14/08/2014
+            Dim item As cSerialPort = DirectCast(ComboBoxEnableSerialPorts.SelectedItem, cSerialPort) ''change made on 14/08/2014
             Dim itemSerialSpeed As CSerialPortSpeed = DirectCast(cboSerialPortSpeed.SelectedItem, CSerialPortSpeed)
             ' If no port is selected, the DLL keeps its previous serial port number.
             If (item IsNot Nothing) Then
@@ -284,10 +284,10 @@ Namespace Forms
                     ' When a port number is forced, the user cannot pick a port and the label
                     ' shows the forced number.
                     If Globals.RegistryManager.GeneralOptions.ForceSerialPortNumber Then
-                        cboPorts.Enabled = False
+                        ComboBoxEnableSerialPorts.Enabled = False
                         lblSerialPortComment.Text = "Forcing serial port number " + Globals.RegistryManager.GeneralOptions.SerialPortNumber.ToString()
                     Else
-                        cboPorts.Enabled = True
+                        ComboBoxEnableSerialPorts.Enabled = True
                         ' This only refreshes the label for the current selection, and it does
                         ' nothing when no port is selected.
                         CboPortsSelectedIndexChanged()
@@ -295,11 +295,11 @@ Namespace Forms
 
                     ' The refresh button follows the port list, so it is disabled whenever a port
                     ' is forced.
-                    btnRefreshSerialPorts.Enabled = cboPorts.Enabled
+                    btnRefreshSerialPorts.Enabled = ComboBoxEnableSerialPorts.Enabled
                     btnXmlViewer.Enabled = False
                 Case CEnums.EnuInterface.HTTP
                     grpConnection.Text = "HTTP Settings"
-                    cboPorts.Enabled = False
+                    ComboBoxEnableSerialPorts.Enabled = False
                     btnRefreshSerialPorts.Enabled = False
                     lblSerialPortComment.Visible = False
                     txtIPAddress.Enabled = True
@@ -309,7 +309,7 @@ Namespace Forms
                     btnXmlViewer.Enabled = True
                 Case CEnums.EnuInterface.TCP
                     grpConnection.Text = "TCP Settings"
-                    cboPorts.Enabled = False
+                    ComboBoxEnableSerialPorts.Enabled = False
                     btnRefreshSerialPorts.Enabled = False
                     lblSerialPortComment.Visible = False
                     txtIPAddress.Enabled = True
@@ -318,7 +318,7 @@ Namespace Forms
                     txtTCPPortNumber.Text = CStr(Globals.RegistryManager.GeneralOptions.TCPPortNumber)
                 Case CEnums.EnuInterface.WS
                     grpConnection.Text = "WS Settings"
-                    cboPorts.Enabled = False
+                    ComboBoxEnableSerialPorts.Enabled = False
                     btnRefreshSerialPorts.Enabled = False
                     lblSerialPortComment.Visible = False
                     txtIPAddress.Enabled = False
@@ -327,7 +327,7 @@ Namespace Forms
                     txtTCPPortNumber.Text = String.Empty
                 Case CEnums.EnuInterface.SSocket
                     grpConnection.Text = "Socket Settings"
-                    cboPorts.Enabled = False
+                    ComboBoxEnableSerialPorts.Enabled = False
                     btnRefreshSerialPorts.Enabled = False
                     lblSerialPortComment.Visible = False
                     txtIPAddress.Enabled = True
@@ -341,11 +341,11 @@ Namespace Forms
 
         Private Sub CboPortsSelectedIndexChanged()
             ' SelectedIndex is -1 when nothing is selected.
-            If (cboPorts.SelectedIndex < 0) Then
+            If (ComboBoxEnableSerialPorts.SelectedIndex < 0) Then
                 Return
             End If
 
-            Dim item As cSerialPort = DirectCast(cboPorts.Items(cboPorts.SelectedIndex), cSerialPort)
+            Dim item As cSerialPort = DirectCast(ComboBoxEnableSerialPorts.Items(ComboBoxEnableSerialPorts.SelectedIndex), cSerialPort)
             If (item Is Nothing) Then
                 Return
             End If

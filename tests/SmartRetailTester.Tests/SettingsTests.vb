@@ -58,7 +58,7 @@ Public Class SettingsTests
                         Assert.Equal("10.0.0." & t.Item1, fresh.POSIPAddress)
                         Assert.Equal(port, fresh.TCPPortNumber)
                         Assert.Equal(t.Item3 & " Settings", Main.grpConnection.Text)
-                        Assert.False(Main.cboPorts.Enabled)
+                        Assert.False(Main.ComboBoxEnableSerialPorts.Enabled)
                         Assert.True(Main.txtIPAddress.Enabled)
                         Assert.Equal("10.0.0." & t.Item1, Main.txtIPAddress.Text)
                         Assert.Equal(port.ToString(), Main.txtTCPPortNumber.Text)
@@ -67,7 +67,7 @@ Public Class SettingsTests
                     EditOptions(DialogResult.OK, Sub(s) s.cboInterfaceType.SelectedIndex = 3)
                     Assert.Equal(CEnums.EnuInterface.WS, Saved().InterfaceType)
                     Assert.Equal("WS Settings", Main.grpConnection.Text)
-                    Assert.False(Main.cboPorts.Enabled Or Main.txtIPAddress.Enabled Or Main.txtTCPPortNumber.Enabled)
+                    Assert.False(Main.ComboBoxEnableSerialPorts.Enabled Or Main.txtIPAddress.Enabled Or Main.txtTCPPortNumber.Enabled)
                     Assert.Equal("", Main.txtIPAddress.Text & Main.txtTCPPortNumber.Text)
 
                     ' Cancel keeps the options, the registry and the window as they were.
@@ -90,7 +90,7 @@ Public Class SettingsTests
                 End Try
                 Assert.Equal(CEnums.EnuInterface.USB, Saved().InterfaceType)
                 Assert.Equal("USB Settings", Main.grpConnection.Text)
-                Assert.True(Main.cboPorts.Enabled)
+                Assert.True(Main.ComboBoxEnableSerialPorts.Enabled)
                 Assert.False(Main.txtIPAddress.Enabled)
             End Sub)
     End Sub
@@ -214,15 +214,15 @@ Public Class SettingsTests
                 Main.MyTabControl.SelectedIndex = 0
                 Dim sagem As New cSerialPort With {.COMPortNumber = 7, .COMPortString = "COM7", .Description = "COM7 - SAGEM"}
                 Dim other As New cSerialPort With {.COMPortNumber = 8, .COMPortString = "COM8", .Description = "COM8 - Modem"}
-                Main.cboPorts.Items.AddRange({sagem, other})
-                Main.cboPorts.SelectedItem = other
+                Main.ComboBoxEnableSerialPorts.Items.AddRange({sagem, other})
+                Main.ComboBoxEnableSerialPorts.SelectedItem = other
                 Assert.Equal("Device not supported!", Main.lblSerialPortComment.Text)
-                Main.cboPorts.SelectedItem = sagem
+                Main.ComboBoxEnableSerialPorts.SelectedItem = sagem
                 Assert.Equal("", Main.lblSerialPortComment.Text)
                 ' Refresh lists only what the system reports (here nothing: Mono has no WMI).
                 Main.btnRefreshSerialPorts.PerformClick()
-                Assert.DoesNotContain(sagem, Main.cboPorts.Items.Cast(Of Object)())
-                Assert.DoesNotContain(other, Main.cboPorts.Items.Cast(Of Object)())
+                Assert.DoesNotContain(sagem, Main.ComboBoxEnableSerialPorts.Items.Cast(Of Object)())
+                Assert.DoesNotContain(other, Main.ComboBoxEnableSerialPorts.Items.Cast(Of Object)())
 
                 Dim fetched = Path.Combine(Path.GetTempPath(), "SettingsTests-" & Guid.NewGuid().ToString("N") & ".txt")
                 File.WriteAllText(fetched, "records")
