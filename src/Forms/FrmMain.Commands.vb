@@ -244,11 +244,11 @@ Partial Public Class FrmMain
 
 
     Private Sub StartToolStripMenuItem_Click(sender As Object, e As EventArgs) Handles StartToolStripMenuItem.Click
-        MessageBox.Show((ServicesManager.StartService(RegistryManager.GeneralOptions.EvtetecPaymentServiceName)).ToString())
+        MessageBox.Show(ServicesManager.StartService(RegistryManager.GeneralOptions.EvtetecPaymentServiceName))
     End Sub
 
     Private Sub StopToolStripMenuItem_Click(sender As Object, e As EventArgs) Handles StopToolStripMenuItem.Click
-        MessageBox.Show(ServicesManager.StopService(RegistryManager.GeneralOptions.EvtetecPaymentServiceName).ToString())
+        MessageBox.Show(ServicesManager.StopService(RegistryManager.GeneralOptions.EvtetecPaymentServiceName))
     End Sub
 
 

@@ -275,7 +275,7 @@ Namespace Forms
         Private Sub UpdateControls()
             ' The registry value is cast to EnuInterface. A value matching no Case leaves the
             ' connection controls as they were.
-            Select Case CType(Globals.RegistryManager.GeneralOptions.InterfaceType, CEnums.EnuInterface)
+            Select Case Globals.RegistryManager.GeneralOptions.InterfaceType
                 Case CEnums.EnuInterface.USB
                     grpConnection.Text = "USB Settings"
                     lblSerialPortComment.Visible = True
